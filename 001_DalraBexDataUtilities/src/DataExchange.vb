@@ -794,8 +794,9 @@ Namespace DalraBex.DataUtilities
 
             Select Case Framework.DataExchange.GetRecordType(GetType(T))
                 Case Framework.DataExchange.RecordType.Order
-                    ' T must be a type that an Order converts to with CType.
-                    GetUnsharedOrders(connection, transaction, partner, ids).ForEach(Sub(x) recordsToUpdate.Add(CType(x, T)))
+                    ' T must be Order or a type an Order is cast to; the cast goes through Object, as
+                    ' an Order has no conversion to an unconstrained T.
+                    GetUnsharedOrders(connection, transaction, partner, ids).ForEach(Sub(x) recordsToUpdate.Add(CType(CObj(x), T)))
                 Case Else
                     Throw New NotSupportedException(String.Format("{0} does not support record type '{1}'.", NameOf(GetUnsharedRecords), Framework.DataExchange.GetRecordType(GetType(T))))
             End Select

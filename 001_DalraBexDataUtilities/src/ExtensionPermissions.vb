@@ -154,7 +154,7 @@ Namespace DalraBex.DataUtilities
         Access.Timeout = 30000
         For x As Integer = 1 To 3
           Try
-            permissions = Access.ExtensionPermissions(s_extensionPermissionsKey, (From code As Guid In productCodes Select code.ToString).ToArray, Properties.CurrentCompanyAccountID, Properties.CurrentUserID, New Guid(DalraBexMS.CompanyAdminService.ClientID))
+            permissions = Access.ExtensionPermissions(s_extensionPermissionsKey, (From code As Guid In productCodes Select codeText = code.ToString).ToArray, Properties.CurrentCompanyAccountID, Properties.CurrentUserID, New Guid(DalraBexMS.CompanyAdminService.ClientID))
             Exit For
           Catch ex As Exception
             Threading.Thread.Sleep(3000)

@@ -259,6 +259,7 @@ Namespace DalraBex.DataUtilities
         ''' Returns Nothing for Nothing. The card number leaves the SecureString as plain text,
         ''' because EPCard takes it as a string.
         ''' </summary>
+        <Runtime.CompilerServices.Extension()>
         Public Function ToEPCard(value As Card) As EPCard
             If value Is Nothing Then
                 Return Nothing
@@ -289,6 +290,7 @@ Namespace DalraBex.DataUtilities
         ''' <summary>
         ''' value must not be Nothing, because it is read without a check.
         ''' </summary>
+        <Runtime.CompilerServices.Extension()>
         Public Function ToResponse(value As EPResponse) As Response
             Dim otResponse As New Response With {
                 .ApprovalCode = value.ApprovalCode,
@@ -325,6 +327,7 @@ Namespace DalraBex.DataUtilities
                 Case Else : Return TCardTypes.ctUnknown
             End Select
         End Function
+        <Runtime.CompilerServices.Extension()>
         Public Function ToCardType(value As TCardTypes) As Card.Types
             Select Case value
                 Case TCardTypes.ctAMEX : Return Card.Types.AMEX
@@ -353,6 +356,7 @@ Namespace DalraBex.DataUtilities
                 Case Else : Return CCCVVPresences.cvpNotProvided
             End Select
         End Function
+        <Runtime.CompilerServices.Extension()>
         Public Function ToCVVPresence(value As CCCVVPresences) As Card.CVVPresences
             Select Case value
                 Case CCCVVPresences.cvpIllegible : Return Card.CVVPresences.Illegible
@@ -365,6 +369,7 @@ Namespace DalraBex.DataUtilities
         ''' <summary>
         ''' Any value outside the three cases returns the default IchargeGateways value.
         ''' </summary>
+        <Runtime.CompilerServices.Extension()>
         Public Function ToIChargeGateway(value As Gateway.Types) As IchargeGateways
             Dim otGateway As IchargeGateways
             Select Case value
@@ -643,6 +648,7 @@ Namespace DalraBex.DataUtilities
         ''' Persistent fields are read from company settings and decrypted. Other fields are either
         ''' generated on each call or returned as String.Empty.
         ''' </summary>
+        <Runtime.CompilerServices.Extension()>
         Public Function GetFieldValue(ByRef gateway As Gateway, ByVal field As Gateway.Fields) As String
             ' (get encrypted values for gateway/field stored in database, return decrypted value)
             If GatewayPersistentFields(gateway.Type).Contains(field) Then
@@ -854,6 +860,7 @@ Namespace DalraBex.DataUtilities
             End If
         End Function
 
+        <Runtime.CompilerServices.Extension()>
         Public Function FormatTransactionAmount(ByRef gateway As Gateway, ByVal transactionAmountString As String) As String
             ' transactionAmountString must not be Nothing, because Trim runs before any check.
             Dim result As String = transactionAmountString.Trim

@@ -133,7 +133,7 @@ Public Class BillingViewToContract : Implements IBillingView
     End Sub
 
     Public Sub Initialize(extensionName As String, extensionID As String, connectionString As String, webServiceURL As String) Implements IBillingView.Initialize
-        _contract.Initialize(extensionName, extensionID, connectionString)
+        _contract.Initialize(extensionName, extensionID, connectionString, webServiceURL)
     End Sub
 
     ''' <summary>

@@ -32,6 +32,7 @@ Public Class AccessorialItem
         <Description("Custom Write-In Charge")> AdHocCharge = 4
         <Description("Tax")> Tax = 5
         <Description("Signature Capture (Collection)")> SignatureCaptureOnPickup = 6
+        <Description("User-Defined Custom Input")> UserDefinedCustomInput = 7
     End Enum
 
     ''' <summary>
@@ -42,6 +43,7 @@ Public Class AccessorialItem
         Desktop = 1
         CustomerWebPortal = 2
         Both = 3
+        Model = 4
     End Enum
 
     Public Enum InputField
@@ -99,6 +101,10 @@ Public Class AccessorialItem
         BothExclusive = LowerExclusive + UpperExclusive
         InclusiveExclusive = LowerInclusive + UpperExclusive
         ExclusiveInclusive = LowerExclusive + UpperInclusive
+        ''' <summary>
+        ''' Discrete values: both bounds belong to the range.
+        ''' </summary>
+        Discrete = BothInclusive
     End Enum
 
     ''' <summary>

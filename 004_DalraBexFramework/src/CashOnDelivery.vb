@@ -12,6 +12,7 @@ Public Class CashOnDelivery
         None
         OnPickUp
         OnDelivery
+        PickupAndDelivery
     End Enum
 
     ''' <summary>

@@ -328,6 +328,18 @@ Public Module Crypto
         None
         DES
         AES
+        ''' <summary>
+        ''' DES text in Base64 (EncryptToBase64String/DecryptFromBase64String): the same as DES.
+        ''' </summary>
+        Base64 = DES
+        ''' <summary>
+        ''' AES text (EncryptAES/DecryptAES), which is Base64: the same as AES.
+        ''' </summary>
+        AES_Base64 = AES
+        ''' <summary>
+        ''' AES text carried as its UTF-8 bytes.
+        ''' </summary>
+        AES_Byte = 4
     End Enum
 
 End Module

@@ -23,7 +23,7 @@ Public Class Customer
 
 #Region " Public Properties "
 
-    Public Property ID() As Guid
+    Public Property ID() As Guid Implements IBranchable.ID
         Get
             Return _ID
         End Get
@@ -697,9 +697,9 @@ Public Class CompanyName
         End Set
     End Property
     ''' <summary>
-    ''' dc reads and writes the _CompanyName field.
+    ''' CompanyName reads and writes the _CompanyName field.
     ''' </summary>
-    Public Property dc() As String
+    Public Property CompanyName() As String
         Get
             Return _CompanyName
         End Get

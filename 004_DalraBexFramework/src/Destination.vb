@@ -19,7 +19,7 @@ Public Class Destination
 #Region " Properties "
 
     Private _ID As Guid
-    Public Property ID() As Guid
+    Public Property ID() As Guid Implements IBranchable.ID
         Get
             Return _ID
         End Get

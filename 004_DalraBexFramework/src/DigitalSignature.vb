@@ -18,6 +18,9 @@ Public Class DigitalSignature
         OnPickUp
         OnDelivery
         OnPickUpAndDelivery
+        Pickup = OnPickUp
+        Delivery = OnDelivery
+        PickupAndDelivery = OnPickUpAndDelivery
     End Enum
 
     ''' <summary>

@@ -17,11 +17,16 @@ Public Class Order
     ZoneToZone
     Mileage
     FlatRate
+    ''' <summary>
+    ''' The price set's base price, looked up zone to zone.
+    ''' </summary>
+    BasePrice = ZoneToZone
   End Enum
 
   Public enum BillingStatusTypes
     NotBilled
     Billed
+    Unbilled = NotBilled
   End Enum
 
   Public Enum SubmissionSourceTypes
@@ -119,7 +124,7 @@ Public Class Order
   ''' </summary>
   ''' <value></value>
   ''' <remarks></remarks>
-  Public Property ID As Guid
+  Public Property ID As Guid Implements IBranchable.ID
 
   Private _Branches As String
   Public Property Branches As String Implements IBranchable.Branches
@@ -1173,6 +1178,31 @@ Public Class Order
 
     Return CDbl(totalCubicDimensions)
   End Function
+
+  ''' <summary>
+  ''' Turns the order's dates, and those of its pickup and delivery states, from local time into
+  ''' UTC before the order leaves this machine; ConvertDatePropertiesByTimeZone turns them back.
+  ''' Unset dates (Nothing) stay unset, and dates already in UTC are left as they are.
+  ''' </summary>
+  Public Sub ConvertToUniversalDateTimes()
+    Dim toUniversal = Function(value As Date) If(value = Nothing, value, value.ToUniversalTime)
+
+    Me.WhenSubmitted = toUniversal(Me.WhenSubmitted)
+    Me.LastModified = toUniversal(Me.LastModified)
+    Me.CreationDate = toUniversal(Me.CreationDate)
+
+    For Each state As ItemState In {Me.Pickup, Me.Delivery}
+      If state Is Nothing Then Continue For
+      state.PreferredPickupTime = toUniversal(state.PreferredPickupTime)
+      state.ActualPickupTime = toUniversal(state.ActualPickupTime)
+      state.ActualDeliveryTime = toUniversal(state.ActualDeliveryTime)
+      state.EarliestArrivalTime = toUniversal(state.EarliestArrivalTime)
+      state.LatestArrivalTime = toUniversal(state.LatestArrivalTime)
+      state.PreferredArrivalTime = toUniversal(state.PreferredArrivalTime)
+      state.WaitTimeStart = toUniversal(state.WaitTimeStart)
+      state.WaitTimeEnd = toUniversal(state.WaitTimeEnd)
+    Next
+  End Sub
 
 
   ''' <summary>

@@ -24,5 +24,13 @@ Public Class Payment
         <Description("Excessive")> Excessive = 4
         <Description("Credit")> Credit = 8
         <Description("Split")> Split = 16
+        ''' <summary>
+        ''' Names used by the data access: a credit, and an invoice remitted by credit, are both
+        ''' Credit; an overpayment is Excessive.
+        ''' </summary>
+        <Description("Credit")> CreditAdjustment = Credit
+        <Description("Credit")> RemitInvoice = Credit
+        <Description("Excessive")> OverPayment = Excessive
+        <Description("Retainer")> Retainer = 32
     End Enum
 End Class

@@ -1,4 +1,4 @@
-Imports System.Data.IDbDataParameter, System.Data.SqlServerCe, System.Data.SqlClient, System.Data.SQLite, System.Data
+Imports System.Data.SqlServerCe, System.Data.SqlClient, System.Data.SQLite, System.Data
 
 'This is the main price list.
 <Serializable> Public Class PriceSet
@@ -63,7 +63,7 @@ Imports System.Data.IDbDataParameter, System.Data.SqlServerCe, System.Data.SqlCl
                 Case DataProviders.SqlClient
                     cmd = New SqlClient.SqlCommand("", conn)
                 Case DataProviders.SQLite
-                    cmd = New SQLiteCommand(conn)
+                    cmd = New SQLiteCommand(DirectCast(conn, SQLiteConnection))
                 Case Else
                     cmd = New SqlCeCommand("", conn)
             End Select

@@ -1,4 +1,4 @@
-Imports System.Data.IDbDataParameter, System.Data.SqlServerCe, System.Data.SqlClient, System.Data.SQLite, System.Data
+Imports System.Data.SqlServerCe, System.Data.SqlClient, System.Data.SQLite, System.Data
 
 ''' <summary>
 ''' One price from one zone to another within the price set PriceSetID.

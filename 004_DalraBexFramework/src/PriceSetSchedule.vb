@@ -47,6 +47,7 @@ Imports System.Collections.Generic, System.Text
             NotSpecified
             ByMinutes
             ToSpecificTime
+            Minutes = ByMinutes
         End Enum
 
         Public Sub New()

@@ -8,5 +8,9 @@ Public Class PriceSetTypes
         Customer
         Driver
         All
+        ''' <summary>
+        ''' No type: callers use it for "any type".
+        ''' </summary>
+        None
     End Enum
 End Class

@@ -116,6 +116,10 @@ Public Class Status
         Stored = 7
         UnassignedStored = 8
         Quoted = 9
+        ''' <summary>
+        ''' Entered and waiting to be submitted: the same as None.
+        ''' </summary>
+        Waiting = None
     End Enum
 
     Public Shared Function GetDisplayText(ByVal Status As OrderStatusBase) As String

@@ -20,7 +20,7 @@ Public Class User
     Public Event Created(ByVal sender As Object, ByVal e As System.EventArgs)
     Public Event Changed(ByVal sender As Object, ByVal e As System.EventArgs)
 
-    Public Property ID As Guid
+    Public Property ID As Guid Implements IBranchable.ID
     Public Property PartnerID As Guid
     Public Property Branches As String Implements IBranchable.Branches
     <DisplayName("First Name")> Public Property FirstName As String
@@ -375,6 +375,86 @@ Public Class User
         PurgeDeletedItems = 60
         MicrosoftSQLServerTransfers = 61
         MicrosoftAccessTransfers = 62
+        EditCustomerLocationAssignment = 63
+
+        ''' <summary>
+        ''' Other names for the members above, as the data access and its permission list name
+        ''' them. Each keeps the number of the member it stands for, so saved code strings keep
+        ''' their meaning.
+        ''' </summary>
+        OrdersCreate = CreateOrder
+        OrdersEdit = EditOrder
+        OrdersDelete = DeleteOrder
+        DalraBexAccount = DalraBexAccountInformation
+        UsersCreate = CreateUser
+        AddUsers = CreateUser
+        UsersEdit = EditUser
+        EditUsers = EditUser
+        UsersDelete = DeleteUser
+        ArchiveUsers = DeleteUser
+        ViewCustomerCreditCardInfo = ViewCustomerCreditCardInformation
+        UpdateCustomerCreditCardInfo = UpdateCustomerCreditCardInformation
+        TimeClockSessionsCreate = CreateUserSessions
+        ModifyTimeClockSessions = ModifyUserSessions
+        LocationsCreate = CreateLocation
+        LocationsEdit = EditLocation
+        EditLocations = EditLocation
+        LocationsDelete = DeleteLocation
+        ZonesCreate = CreateZone
+        WizardMappingAddZones = CreateZone
+        ZonesEdit = EditZone
+        WizardMappingEditZones = EditZone
+        ZonesDelete = DeleteZone
+        WizardMappingDeleteZones = DeleteZone
+        PriceSetsCreate = CreatePriceSet
+        PriceSetsEdit = EditPriceSet
+        EditPriceLists = EditPriceSet
+        PriceSetsDelete = DeletePriceSet
+        DeletePriceLists = DeletePriceSet
+        PriceModifiersCreate = CreateModifier
+        Prices_CreateModifiers = CreateModifier
+        PriceModifiersEdit = EditModifier
+        Prices_EditModifiers = EditModifier
+        PriceModifiersDelete = DeleteModifier
+        Prices_DeleteModifiers = DeleteModifier
+        CustomersCreate = CreateCustomer
+        AddCustomers = CreateCustomer
+        CustomersEdit = EditCustomer
+        EditCustomers = EditCustomer
+        CustomersDelete = DeleteCustomer
+        ArchiveCustomers = DeleteCustomer
+        RoutesCreate = CreateRoute
+        RoutesEdit = EditRoute
+        ManageRoutes = EditRoute
+        RoutesDelete = DeleteRoute
+        DeleteRoutes = DeleteRoute
+        InvoicesCreate = CreateInvoice
+        NewInvoice = CreateInvoice
+        InvoicesEdit = EditInvoice
+        EditInvoiceDetails = EditInvoice
+        InvoicesDelete = DeleteInvoice
+        PaymentsCreate = CreatePayment
+        CreatePayments = CreatePayment
+        PaymentsEdit = EditPayment
+        EditPayments = EditPayment
+        PaymentsDelete = DeletePayment
+        DeletePayments = DeletePayment
+        ReportsCreate = CreateReport
+        AddReportCustomization = CreateReport
+        ReportsEdit = EditReport
+        EditReportCustomization = EditReport
+        ReportsDelete = DeleteReport
+        DeleteReportCustomization = DeleteReport
+        VehiclesCreate = CreateVehicle
+        VehiclesEdit = EditVehicle
+        SetVehicle = EditVehicle
+        VehiclesDelete = DeleteVehicle
+        EraseVehicle = DeleteVehicle
+        ReportsPublish = PublishReport
+        PublishReportCustomization = PublishReport
+        GlobalQuickViews = ModifyGlobalQuickViews
+        MsSqlServer = MicrosoftSQLServerTransfers
+        MsAccess = MicrosoftAccessTransfers
     End Enum
 
     Public Property Permissions As String

@@ -11,6 +11,8 @@ Public Class UserDefinedField
         Customers = 2
         Vehicles = 3
         Users = 4
+        Shipment = Shipments
+        Tracking = Shipments
     End Enum
 
     Private _DatabaseColumnName As String

@@ -20,11 +20,11 @@ Public Class UserSession
     ''' Kept beside VehicleID as a separate string; nothing here keeps the two in step.
     ''' </summary>
     Private _VehicleFleetID As String
-    Private _StartMileage As Integer
+    Private _StartMileage As Double
     ''' <summary>
     ''' Both mileage fields default to 0, so a session whose EndMileage was never set reads 0.
     ''' </summary>
-    Private _EndMileage As Integer
+    Private _EndMileage As Double
     Private _LastModified As Date
     Private _LastModifiedBy As Guid
     Private _SyncVersion As Long
@@ -103,20 +103,20 @@ Public Class UserSession
         End Set
     End Property
 
-    Public Property StartMileage As Integer
+    Public Property StartMileage As Double
         Get
             Return _StartMileage
         End Get
-        Set(value As Integer)
+        Set(value As Double)
             _StartMileage = value
         End Set
     End Property
 
-    Public Property EndMileage As Integer
+    Public Property EndMileage As Double
         Get
             Return _EndMileage
         End Get
-        Set(value As Integer)
+        Set(value As Double)
             _EndMileage = value
         End Set
     End Property

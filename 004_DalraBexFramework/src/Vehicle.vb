@@ -35,7 +35,7 @@ Public Class Vehicle
     ''' The picture is kept only as PNG bytes; Picture converts to and from Image.
     ''' </summary>
     Private _PictureBytes As Byte()
-    Public Property ID As Guid
+    Public Property ID As Guid Implements IBranchable.ID
         Get
             Return _ID
         End Get

@@ -216,6 +216,7 @@ Public Class BillingViewToContract
         _connectionString = connectionString
         _extensionName = extensionName
         _extensionID = extensionID
+        _webServiceURL = webServiceURL
 
         ' This overload also passes webServiceURL to the view. The same order applies:
         ' InitializeInternal first, then Initialize.

@@ -152,7 +152,7 @@ Partial Public Class Customers
                 ' are no rows. UpdateCustomer later saves its changes through GetChanges.
                 Using command As New SQLite.SQLiteCommand("SELECT * FROM CompanyNames WHERE CustomerID = @CustomerID AND (Archived = 0 OR Archived IS NULL) ORDER BY CompanyName COLLATE NOCASE", connection)
                     command.Parameters.AddWithValue("@CustomerID", customerID)
-                    customerItem.CompanyNamesDataSet = DataAccess.GetTemplateDataSet(connection, "CompanyNames")
+                    customerItem.CompanyNamesDataSet = Me.GetTemplateDataSet(connection, "CompanyNames")
                     Using adapter As New SQLite.SQLiteDataAdapter(command)
                         If adapter.Fill(customerItem.CompanyNamesDataSet, "CompanyNames") > 0 Then
                             For Each row As DataRow In customerItem.CompanyNamesDataSet.Tables(0).Rows
@@ -171,7 +171,7 @@ Partial Public Class Customers
             If Not propertiesToIgnore.Contains(String.Format("{0}.{1}", "Customer", "SubaccountsDataSet")) Then
                 Using command As New SQLite.SQLiteCommand("SELECT * FROM CustomerSubaccounts WHERE CustomerID = @CustomerID AND (Archived = 0 OR Archived IS NULL)", connection)
                     command.Parameters.AddWithValue("@CustomerID", customerID)
-                    customerItem.SubaccountsDataSet = DataAccess.GetTemplateDataSet(connection, "CustomerSubaccounts")
+                    customerItem.SubaccountsDataSet = Me.GetTemplateDataSet(connection, "CustomerSubaccounts")
                     Using adapter As New SQLite.SQLiteDataAdapter(command)
                         ' Kept as a DataSet so edits to subaccounts can be saved by
                         ' UpdateCustomer through GetChanges.
@@ -321,7 +321,7 @@ Partial Public Class Customers
                     If String.IsNullOrEmpty(customer.Password) Then
                         command.Parameters.AddWithValue("@Password", DBNull.Value)
                     Else
-                        Dim encryptedPassword As String = Crypto.EncryptToBase64String(customer.Password, "YOUR_PASSPHRASE")
+                        Dim encryptedPassword As String = Crypto.EncryptAES(customer.Password, "YOUR_PASSPHRASE")
                         command.Parameters.AddWithValue("@Password", encryptedPassword)
                     End If
 
@@ -347,7 +347,7 @@ Partial Public Class Customers
                     ' which If treats as False. Both a missing and an empty card number are
                     ' therefore stored as "" rather than NULL.
                     If customer.CreditCardNumberSecure?.Length > 0 Then
-                        Dim creditCardNumber As String = Crypto.EncryptToBase64String(customer.CreditCardNumberSecure.ToPlainTextString, "YOUR_PASSPHRASE")
+                        Dim creditCardNumber As String = Crypto.EncryptAES(customer.CreditCardNumberSecure.ToPlainTextString, "YOUR_PASSPHRASE")
                         command.Parameters.AddWithValue("@CreditCardNumber", creditCardNumber)
                     Else
                         command.Parameters.AddWithValue("@CreditCardNumber", "")
@@ -815,7 +815,7 @@ Partial Public Class Customers
                     If hugeList.Count > 200 Or i = operations.Count - 1 Then
                         Dim sw As New Stopwatch
                         sw.Start()
-                        Dim speedTotal As Decimal = MissingDataHost.GetOrderTotalCost(hugeList.ToArray)
+                        Dim speedTotal As Decimal = GetOrderTotalCost(hugeList.ToArray)
                         balance += speedTotal
                         sw.Stop()
                         hugeList.Clear()

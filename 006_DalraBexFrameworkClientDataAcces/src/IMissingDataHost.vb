@@ -2,7 +2,7 @@ Imports System.Collections.Generic
 Imports DalraBex.Framework
 
 Public Interface IMissingDataHost
-    Function GetMissingOrders(ByVal ParamArray orderIds() As Guid) As List(Of Business.Order)
+    Function GetMissingOrders(ByVal ParamArray orderIds() As Guid) As List(Of Order)
     Function GetOrderTotalCost(ByVal ParamArray orderIds() As Guid) As Decimal
     ''' <summary>
     ''' Each argument is one group's Guid array; a call may pass any number of groups, including

@@ -382,14 +382,14 @@ Public Class Invoices
     End Sub
 
 
-    Public Function FindInvoicesContainingOrder(ParamArray orderIDs() As Guid) As Generic.Dictionary(Of Guid, String)
+    Public Function FindInvoicesContainingOrder(ParamArray orderIDs() As Guid) As Dictionary(Of Guid, String)
         Using connection As SQLiteConnection = GetConnection()
             Return FindInvoicesContainingOrder(connection, orderIDs)
         End Using
     End Function
 
-    Public Function FindInvoicesContainingOrder(ByRef connection As SQLiteConnection, ParamArray orderIDs() As Guid) As Generic.Dictionary(Of Guid, String)
-        Dim result As New Generic.Dictionary(Of Guid, String)
+    Public Function FindInvoicesContainingOrder(ByRef connection As SQLiteConnection, ParamArray orderIDs() As Guid) As Dictionary(Of Guid, String)
+        Dim result As New Dictionary(Of Guid, String)
         ' A Nothing or empty array returns an empty dictionary without touching the database.
         If orderIDs IsNot Nothing AndAlso orderIDs.Length > 0 Then
             Using command As New SQLiteCommand("SELECT ID, Orders FROM Invoices WHERE (Archived IS NULL OR Archived = 0)", connection)
@@ -469,7 +469,7 @@ Public Class Invoices
     ''' The dictionary maps invoice ID to its raw Orders text, as returned by
     ''' FindInvoicesContainingOrder.
     ''' </summary>
-    Public Sub RemoveOrderFromInvoices(ByVal orderID As Guid, ByVal invoices As Generic.Dictionary(Of Guid, String))
+    Public Sub RemoveOrderFromInvoices(ByVal orderID As Guid, ByVal invoices As Dictionary(Of Guid, String))
 
         If UserPermissions.IsPermissionDenied(Nothing, User.PermissionType.EditInvoiceDetails) Then Return
 

@@ -482,13 +482,20 @@ Partial Public Class Modifiers
   End Sub
 
   Public Sub ArchiveGroupItem(ByVal itemID As Guid)
+    Using connection = GetConnection()
+      ArchiveGroupItem(connection, itemID)
+    End Using
+  End Sub
+
+  ''' <summary>
+  ''' Writes on the caller's connection, so a reader still open on it does not lock the file.
+  ''' </summary>
+  Public Sub ArchiveGroupItem(ByRef connection As SQLiteConnection, ByVal itemID As Guid)
     If UserPermissions.IsPermissionDenied(Nothing, User.PermissionType.Prices_DeleteModifiers) Then Exit Sub
 
-    Using connection = GetConnection()
-      Using command As New SQLiteCommand("UPDATE ModifierGroups Set Archived = 1, ClientChanged = 1 WHERE ID = @ID", connection)
-        command.Parameters.AddWithValue("@ID", itemID)
-        command.ExecuteNonQuery()
-      End Using
+    Using command As New SQLiteCommand("UPDATE ModifierGroups Set Archived = 1, ClientChanged = 1 WHERE ID = @ID", connection)
+      command.Parameters.AddWithValue("@ID", itemID)
+      command.ExecuteNonQuery()
     End Using
   End Sub
 
@@ -530,7 +537,7 @@ Partial Public Class Modifiers
             Continue While
           ElseIf subItemID = itemID Then
             'Circular reference to itself. Archive the link in the database, then skip to the next row. 
-            ArchiveGroupItem(r.GetGuidOrDefault("ID"))
+            ArchiveGroupItem(connection, r.GetGuidOrDefault("ID"))
             Continue While
           End If
 

@@ -76,7 +76,7 @@ Public Class PackageTypes
         Dim result As New UpdateResult
         If item Is Nothing Then Return result
         If Not forceUpdate Then
-            result = UpdateResult.CompareSyncVersion("Users", item.ID, item.SyncVersion)
+            result = UpdateResult.CompareSyncVersion("PackageType", item.ID, item.SyncVersion)
             If result.Status = UpdateResult.UpdateStatus.SyncVersionsDoNotMatch Then
                 '  The sync version in the database does not match the sync version of this item.
                 '  It was likely updated by another user since we last retrieved it.

@@ -193,7 +193,7 @@ Partial Public Class UserDefinedFields
 
     Public Shared Function GetItem(ByVal recordID As Guid, ByVal columnName As String, ByVal recordType As UserDefinedField.RecordTypes) As UserDefinedField
         ' Opens its own connection; the ByRef overload lets the caller reuse an open one.
-        Using connection As SQLite.SQLiteConnection = Connection.GetConnection()
+        Using connection As SQLite.SQLiteConnection = ClientDataAccess.Connection.GetConnection()
             Return GetItem(connection, recordID, columnName, recordType)
         End Using
     End Function

@@ -146,7 +146,7 @@ Public Module UserPermissions
         End Get
     End Property
 
-    Function IsPermissionGranted(ByVal parentForm As Object, ByVal permissionTypes As User.PermissionType()) As Boolean
+    Function IsPermissionGranted(ByVal parentForm As Object, ByVal ParamArray permissionTypes As User.PermissionType()) As Boolean
         Return Not IsPermissionDenied(parentForm, permissionTypes, False)
     End Function
 
@@ -154,7 +154,7 @@ Public Module UserPermissions
         Return Not IsPermissionDenied(Nothing, permissionTypes, True)
     End Function
 
-    Function IsPermissionDenied(ByVal parentForm As Object, ByVal permissionTypes As User.PermissionType()) As Boolean
+    Function IsPermissionDenied(ByVal parentForm As Object, ByVal ParamArray permissionTypes As User.PermissionType()) As Boolean
         Return IsPermissionDenied(parentForm, permissionTypes, False)
     End Function
 

@@ -208,7 +208,7 @@ Partial Public Class Users
                     ' stored ciphertext would encrypt it a second time. GetItem decrypts with
                     ' the same key argument, so both must change together, along with
                     ' CreateItem.
-                    Dim encryptedPassword As String = Crypto.EncryptToBase64String(item.Password, "YOUR_ENCRYPTION_KEY")
+                    Dim encryptedPassword As String = Crypto.EncryptAES(item.Password, "YOUR_ENCRYPTION_KEY")
                     command.Parameters.AddWithValue("@Password", encryptedPassword)
                     command.Parameters.AddWithValue("@Email", item.Email)
 
@@ -321,7 +321,7 @@ Partial Public Class Users
                     command.Parameters.AddWithValue("@FirstName", item.FirstName)
                     command.Parameters.AddWithValue("@LastName", item.LastName)
                     command.Parameters.AddWithValue("@UserName", item.UserName)
-                    Dim encryptedPassword As String = Crypto.EncryptToBase64String(item.Password, "YOUR_ENCRYPTION_KEY")
+                    Dim encryptedPassword As String = Crypto.EncryptAES(item.Password, "YOUR_ENCRYPTION_KEY")
                     command.Parameters.AddWithValue("@Password", encryptedPassword)
                     command.Parameters.AddWithValue("@Email", item.Email)
 

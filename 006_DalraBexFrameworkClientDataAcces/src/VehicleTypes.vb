@@ -74,7 +74,7 @@ Public Class VehicleTypes
         Dim result As New UpdateResult
         If item Is Nothing Then Return result
         If Not forceUpdate Then
-            result = UpdateResult.CompareSyncVersion("Users", item.ID, item.SyncVersion)
+            result = UpdateResult.CompareSyncVersion("VehicleType", item.ID, item.SyncVersion)
             If result.Status = UpdateResult.UpdateStatus.SyncVersionsDoNotMatch Then
                 '  The sync version in the database does not match the sync version of this item.
                 '  It was likely updated by another user since we last retrieved it.

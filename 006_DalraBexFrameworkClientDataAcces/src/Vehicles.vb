@@ -107,7 +107,7 @@ Public Class Vehicles
     ''' Opens its own connection for callers that do not already hold one.
     ''' </summary>
     Public Shared Function GetFleetIDNumber(ByVal vehicleID As Guid) As String
-        Using connection As SQLiteConnection = Connection.GetConnection()
+        Using connection As SQLiteConnection = ClientDataAccess.Connection.GetConnection()
             Return GetFleetIDNumber(connection, vehicleID)
         End Using
     End Function

@@ -67,14 +67,14 @@ Partial Public Class Zones
     Public Function UpdateItem(ByVal item As Zone, ByVal forceUpdate As Boolean) As UpdateResult
         Dim result As New UpdateResult
         ' Is the user allowed to save?
-        If IsPermissionDenied(, DalraBex.Framework.User.PermissionType.WizardMappingEditZones) Then Return result
+        If IsPermissionDenied(Nothing, DalraBex.Framework.User.PermissionType.WizardMappingEditZones) Then Return result
 
         ' A denied permission or a Nothing item returns a new UpdateResult without writing
         ' anything.
         If item Is Nothing Then Return result
 
         If Not forceUpdate Then
-            result = ClientDataAccess.UpdateResult.CompareSyncVersion("Users", item.ID, item.SyncVersion)
+            result = ClientDataAccess.UpdateResult.CompareSyncVersion("PriceSetLocations", item.ID, item.SyncVersion)
             If result.Status = UpdateResult.UpdateStatus.SyncVersionsDoNotMatch Then Return result
         End If
 
@@ -96,7 +96,7 @@ Partial Public Class Zones
 
     Public Sub ArchiveItem(ByVal itemID As Guid)
         ' Is the user allowed to delete?
-        If IsPermissionDenied(, DalraBex.Framework.User.PermissionType.WizardMappingDeleteZones) Then Return
+        If IsPermissionDenied(Nothing, DalraBex.Framework.User.PermissionType.WizardMappingDeleteZones) Then Return
 
         ' The four updates run in one transaction under the shared TransactionLocker. If anything
         ' fails before Commit, the zone, its details, destinations and selected zones all stay
@@ -137,7 +137,7 @@ Partial Public Class Zones
     ''' </summary>
     Public Sub RestoreItem(ByVal itemID As Guid)
         ' Is the user allowed to restore?
-        If IsPermissionDenied(, DalraBex.Framework.User.PermissionType.WizardMappingEditZones) Then Return
+        If IsPermissionDenied(Nothing, DalraBex.Framework.User.PermissionType.WizardMappingEditZones) Then Return
 
         ' This is the raw stored value, not converted to local time, and it is compared directly
         ' with the stored LastModified of the related rows.
@@ -177,7 +177,7 @@ Partial Public Class Zones
     ''' </summary>
     Public Sub CreateItem(ByVal item As Zone)
         ' Is the user allowed to save?
-        If IsPermissionDenied(, DalraBex.Framework.User.PermissionType.WizardMappingAddZones) Then Return
+        If IsPermissionDenied(Nothing, DalraBex.Framework.User.PermissionType.WizardMappingAddZones) Then Return
 
         Using dbc = GetConnection()
             Using cmd As New SQLiteCommand("INSERT INTO PriceSetLocations (ID, Name, ZipCodes, Cities, PolygonPoints, Archived, CreationDate, LastModified, ClientChanged) VALUES (@ID, @Name, @ZipCodes, @Cities, @PolygonPoints, 0, @CreationDate, @LastModified, @ClientChanged)", dbc)

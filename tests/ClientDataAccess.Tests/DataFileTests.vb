@@ -1,0 +1,70 @@
+Imports System.Data.SQLite
+Imports DalraBex.Framework.ClientDataAccess
+Imports Xunit
+
+''' <summary>
+''' Job D1 (a new local data file, its connection and its settings), then the rules it rests on:
+''' company settings are added only once the server's have come down, and an existing file is
+''' brought up to the shipped schema.
+''' </summary>
+<Collection(TestDataFile.CollectionName)>
+Public Class DataFileTests
+
+    Private Shared Sub Execute(sql As String, ParamArray values As Object())
+        Using cn As SQLiteConnection = Connection.GetConnection()
+            Using command As New SQLiteCommand(sql, cn)
+                For index As Integer = 0 To values.Length - 1
+                    command.Parameters.AddWithValue("@p" & index, values(index))
+                Next
+                command.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub D1_NewDataFileKeepsLocalLoginAndCompanySettings()
+        TestDataFile.Create()
+        Assert.True(DataFileMaintenance.TestConnection(DataFileMaintenance.DataFileEngine.SQLite))
+
+        LocalSettings.SaveSetting("EnableSmoothScrolling", "False")
+        Assert.False(Settings.EnableSmoothScrolling)
+        Assert.Equal("False", LocalSettings.LoadSettingFromDatabase("EnableSmoothScrolling"))
+
+        LocalSettings.SaveSettingForLogin("LastUserName", "jsmith")
+        Assert.Equal("jsmith", LocalSettings.LoadSettingForLogin("LastUserName"))
+
+        ' The first sync brings the company's settings down; after that the client adds its own.
+        Execute("INSERT INTO CompanySettings (ID, Name, Value, Archived, ClientChanged) VALUES (@p0, @p1, @p2, 0, 0)",
+                Guid.NewGuid, "ArchiveDate", "2024-03-01")
+        CompanySettings.SaveSetting("MappingService", "Google")
+        Assert.Equal("Google", CompanySettings.LoadSetting("MappingService"))
+        Assert.Equal(New Date(2024, 3, 1), DataFileMaintenance.CompanyArchiveDate)
+    End Sub
+
+    <Fact>
+    Public Sub CompanySettings_NewSettingRefusedWhileTableIsEmpty()
+        TestDataFile.Create()
+
+        Assert.Throws(Of DataException)(Sub() CompanySettings.SaveSetting("MappingService", "Google"))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateDatabaseSchema_RestoresMissingTableAndColumn()
+        TestDataFile.Create()
+        Execute("DROP TABLE Terms")
+        Execute("ALTER TABLE Routes DROP COLUMN Color")
+
+        Using cn As SQLiteConnection = Connection.GetConnection()
+            Using command As SQLiteCommand = cn.CreateCommand()
+                Assert.False(DataFileMaintenance.TableExists(command, "Terms"))
+                Assert.False(DataFileMaintenance.ColumnExists(command, "Routes", "Color"))
+
+                DataFileMaintenance.UpdateDatabaseSchema(DataFileMaintenance.DataFileEngine.SQLite)
+
+                Assert.True(DataFileMaintenance.TableExists(command, "Terms"))
+                Assert.True(DataFileMaintenance.ColumnExists(command, "Routes", "Color"))
+            End Using
+        End Using
+    End Sub
+
+End Class

@@ -1,0 +1,55 @@
+Imports DalraBex.DataUtilities
+Imports DalraBex.DataUtilities.PaymentProcessor
+Imports DalraBex.Framework.CompilerExtensions
+Imports nsoftware.InPay
+Imports Xunit
+
+''' <summary>
+''' U6 card payments through PaymentProcessor. The gateway stand-in declines every sale unless a
+''' test sets it to approve; its card validator checks the number and expiry for real.
+''' </summary>
+Public Class PaymentTests
+
+    Private Shared Function ValidCard() As Card
+        Return New Card("4111111111111111".ToSecureString, 12, Date.Today.Year + 1, "123")
+    End Function
+
+    <Fact>
+    Public Sub U6_CardSaleIsDeclinedUnlessTheGatewayApproves()
+        ' Environments.None keeps nothing in company settings, so the call runs without a data file.
+        Dim gateway As New Gateway(Gateway.Types.AuthorizeNet, Environments.None)
+        Dim sale As New Transaction(gateway, ValidCard()) With {.InvoiceNumber = "1001", .TransactionAmount = "$25.50"}
+
+        Assert.False(sale.Process("merchant", "secret").Approved)
+
+        Icharge.ApproveSales = True
+        Try
+            Dim response As Response = sale.Process("merchant", "secret")
+            Assert.True(response.Approved)
+            Assert.Equal("25.50", response.ApprovedAmount)
+            Assert.Equal("1001", response.InvoiceNumber)
+        Finally
+            Icharge.ApproveSales = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub U6_CardCheckRefusesABadNumberAndAnExpiredCard()
+        Assert.True(ValidCard().Validate())
+
+        Dim badNumber As New Card("4111111111111112".ToSecureString, 12, Date.Today.Year + 1)
+        Assert.Equal("Invalid credit card number.", Assert.Throws(Of CardException)(Function() badNumber.Validate()).Message)
+
+        Dim expired As New Card("4111111111111111".ToSecureString, 12, Date.Today.Year - 1)
+        Assert.Equal("Credit card has expired.", Assert.Throws(Of CardException)(Function() expired.Validate()).Message)
+    End Sub
+
+    <Fact>
+    Public Sub U6_GatewayWithoutStoredCredentialsRefusesTheTransaction()
+        Dim gateway As New Gateway(Gateway.Types.AuthorizeNet, Environments.None)
+        Dim sale As New Transaction(gateway, ValidCard()) With {.TransactionAmount = "10.00"}
+
+        Assert.Throws(Of GatewayException)(Function() gateway.ValidateTransaction(sale))
+    End Sub
+
+End Class

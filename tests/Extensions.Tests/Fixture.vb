@@ -1,0 +1,166 @@
+Imports DalraBex.Extensions
+Imports DalraBex.Extensions.SDK
+
+''' <summary>
+''' Small extensions written the way an extension author writes them, and the host-side objects
+''' a host hands to them. Each extension records in Initialize what the pipeline had set.
+''' </summary>
+Public Module Fixture
+
+    Public Function Tracking(ext As TrackingView) As HostViews.ITrackingView
+        Return New HostAdapters.TrackingViewToContract(New AddInAdapters.TrackingViewToContract(ext))
+    End Function
+
+    Public Function Independent(ext As IndependentView) As HostViews.IIndependentView
+        Return New HostAdapters.IndependentViewToContract(New AddInAdapters.IndependentViewToContract(ext))
+    End Function
+
+    Public Function Billing(ext As BillingView) As HostViews.IBillingView
+        Return New HostAdapters.BillingViewToContract(New AddInAdapters.BillingViewToContract(ext))
+    End Function
+
+    Public Function Captions(buttons As IEnumerable(Of HostViews.IRibbonButton)) As String()
+        Return buttons.Select(Function(b) b.Caption).ToArray()
+    End Function
+
+End Module
+
+Public Class Button
+    Implements IRibbonButton, IContextMenuButton
+
+    Public Sub New(caption As String)
+        Me.Caption = caption
+    End Sub
+
+    Public ReadOnly Property Caption As String Implements IRibbonButton.Caption, IContextMenuButton.Caption
+End Class
+
+Public Class TrackingExtension
+    Inherits TrackingView
+    Public Seen As String()
+
+    Public Sub New()
+        RibbonPageGroupCaption = "Tracking"
+        Buttons.Add(New Button("Track"))
+        Buttons.Add(New Button("Label"))
+        ContextMenuButton = New Button("Open order")
+    End Sub
+
+    Public Overrides Sub Initialize()
+        Seen = {ExtensionName, ExtensionID.ToString(), ExtensionPath, ConnectionString, WebServiceURL}
+    End Sub
+End Class
+
+Public Class IndependentExtension
+    Inherits IndependentView
+    Public Seen As String()
+
+    Public Sub New()
+        RibbonPageGroupCaption = "Tools"
+        RibbonPageGroupDescription = "Own tools"
+        Buttons.Add(New Button("Import"))
+    End Sub
+
+    Public Overrides Sub Initialize()
+        Seen = {ExtensionName, ExtensionID.ToString(), ConnectionString, WebServiceURL}
+    End Sub
+End Class
+
+Public Class BillingExtension
+    Inherits BillingView
+    Public Seen As String()
+
+    Public Sub New()
+        InvoiceRibbonPageGroupCaption = "Invoices"
+        PaymentRibbonPageGroupCaption = "Payments"
+        InvoiceButtons.Add(New Button("Export invoices"))
+        PaymentButtons.Add(New Button("Export payments"))
+        PaymentContextMenuButton = New Button("Refund")
+        InvoiceExportColumnName = "Exported"
+        ShowInvoiceExportColumn = True
+    End Sub
+
+    Public Overrides Sub Initialize()
+        Seen = {ExtensionName, ExtensionID, ConnectionString, WebServiceURL}
+        InvoiceExtensionInitialized = True
+    End Sub
+End Class
+
+''' <summary>
+''' Counts up from 1, with a prefix for each kind of number.
+''' </summary>
+Public Class Counter
+    Implements SDK.INumberGenerator, HostViews.INumberGenerator
+    Private _last As Integer
+
+    Public Sub New(prefix As String)
+        Me.Prefix = prefix
+    End Sub
+
+    Public ReadOnly Property Prefix As String
+
+    Public Function GenerateCustomerAccountNumber() As String Implements SDK.INumberGenerator.GenerateCustomerAccountNumber, HostViews.INumberGenerator.GenerateCustomerAccountNumber
+        _last += 1
+        Return Prefix & "-C" & _last
+    End Function
+
+    Public Function GenerateTrackingNumber() As String Implements SDK.INumberGenerator.GenerateTrackingNumber, HostViews.INumberGenerator.GenerateTrackingNumber
+        _last += 1
+        Return Prefix & "-T" & _last
+    End Function
+
+    Public Property GenerateCustomerAccountNumberDelegate As SDK.INumberGenerator.GenerateCustomerAccountNumberCallback Implements SDK.INumberGenerator.GenerateCustomerAccountNumberDelegate
+    Public Property GenerateTrackingNumberDelegate As SDK.INumberGenerator.GenerateTrackingNumberCallback Implements SDK.INumberGenerator.GenerateTrackingNumberDelegate
+End Class
+
+''' <summary>
+''' The host's server functions, recording each call with its arguments.
+''' </summary>
+Public Class RecordingServerFunctions
+    Implements HostViews.IServerFunctions
+    Public ReadOnly Calls As New List(Of String)
+
+    Public Function GetCurrentUserPosition(userID As Guid) As Object Implements HostViews.IServerFunctions.GetCurrentUserPosition
+        Calls.Add("GetCurrentUserPosition " & userID.ToString())
+        Return "position"
+    End Function
+
+    Public Function GetUserAvailability(userID As Guid) As Object Implements HostViews.IServerFunctions.GetUserAvailability
+        Calls.Add("GetUserAvailability " & userID.ToString())
+        Return "available"
+    End Function
+
+    Public Function GetUserPositions(userID As Guid, startDate As Date, endDate As Date) As Object() Implements HostViews.IServerFunctions.GetUserPositions
+        Calls.Add($"GetUserPositions {userID} {startDate:yyyy-MM-dd} {endDate:yyyy-MM-dd}")
+        Return {"first", "second"}
+    End Function
+
+    Public Function GetOrderSignatures(orderID As Guid) As Byte()() Implements HostViews.IServerFunctions.GetOrderSignatures
+        Calls.Add("GetOrderSignatures " & orderID.ToString())
+        Return {New Byte() {1, 2}}
+    End Function
+
+    Public Function UpdateUserAvailability(availability As Object) As Boolean Implements HostViews.IServerFunctions.UpdateUserAvailability
+        Calls.Add("UpdateUserAvailability " & availability.ToString())
+        Return True
+    End Function
+
+    Public Function UpdateUserPosition(userID As Guid, latitude As Decimal, longitude As Decimal, timestamp As Date) As Boolean Implements HostViews.IServerFunctions.UpdateUserPosition
+        Calls.Add($"UpdateUserPosition {userID} {latitude} {longitude} {timestamp:yyyy-MM-dd}")
+        Return True
+    End Function
+
+    Public Property GetCurrentUserPositionDelegate As HostViews.IServerFunctions.GetCurrentUserPositionCallBack Implements HostViews.IServerFunctions.GetCurrentUserPositionDelegate
+    Public Property GetUserAvailabilityDelegate As HostViews.IServerFunctions.GetUserAvailabilityCallBack Implements HostViews.IServerFunctions.GetUserAvailabilityDelegate
+    Public Property GetUserPositionsDelegate As HostViews.IServerFunctions.GetUserPositionsCallBack Implements HostViews.IServerFunctions.GetUserPositionsDelegate
+    Public Property GetOrderSignaturesDelegate As HostViews.IServerFunctions.GetOrderSignaturesCallBack Implements HostViews.IServerFunctions.GetOrderSignaturesDelegate
+    Public Property UpdateUserAvailabilityDelegate As HostViews.IServerFunctions.UpdateUserAvailabilityCallBack Implements HostViews.IServerFunctions.UpdateUserAvailabilityDelegate
+    Public Property UpdateUserPositionDelegate As HostViews.IServerFunctions.UpdateUserPositionCallBack Implements HostViews.IServerFunctions.UpdateUserPositionDelegate
+End Class
+
+''' <summary>
+''' The host's client functions, handed through as they are.
+''' </summary>
+Public Class HostClientFunctions
+    Implements HostViews.IClientFunctions
+End Class

@@ -1,0 +1,104 @@
+Imports Xunit
+
+''' <summary>
+''' Each extension is reached from the host view through the host adapter (002), the contract
+''' and the add-in adapter (005), as the add-in pipeline joins them.
+''' </summary>
+Public Class PipelineTests
+
+    Private Shared ReadOnly Id As Guid = Guid.NewGuid()
+    Private Shared ReadOnly Records As Guid() = {Guid.NewGuid(), Guid.NewGuid()}
+    Private Const Url As String = "http://localhost/CompanyAdminService.asmx"
+
+    <Fact>
+    Public Sub TrackingExtensionIsInitializedGetsSelectedOrdersAndShowsItsButtons()
+        Dim ext As New TrackingExtension()
+        Dim host = Tracking(ext)
+
+        host.Initialize("Tracker", Id, "Extensions", "Data Source=local.db", Url)
+        host.SelectedOrders = Records
+
+        Assert.Equal({"Tracker", Id.ToString(), "Extensions", "Data Source=local.db", Url}, ext.Seen)
+        Assert.Equal(Records, ext.SelectedOrderGuids)
+        Assert.Equal({"Track", "Label"}, Captions(host.RibbonButtons))
+        Assert.Equal("Tracking", host.RibbonPageGroupCaption)
+        Assert.Equal("Open order", host.ContextMenuButton.Caption)
+    End Sub
+
+    <Fact>
+    Public Sub IndependentExtensionIsInitializedAndShowsItsButtons()
+        Dim ext As New IndependentExtension()
+        Dim host = Independent(ext)
+
+        host.Initialize("Tools", Id, "Data Source=local.db", Url)
+
+        Assert.Equal({"Tools", Id.ToString(), "Data Source=local.db", Url}, ext.Seen)
+        Assert.Equal({"Import"}, Captions(host.Buttons))
+        Assert.Equal("Own tools", host.RibbonPageGroupDescription)
+    End Sub
+
+    <Fact>
+    Public Sub BillingExtensionIsInitializedWithItsUrlAndKeepsInvoicesAndPaymentsApart()
+        Dim ext As New BillingExtension()
+        Dim host = Billing(ext)
+
+        host.Initialize("Billing", Id.ToString(), "Data Source=local.db", Url)
+        host.SelectedInvoices = {Records(0)}
+        host.SelectedPayments = {Records(1)}
+
+        Assert.Equal({"Billing", Id.ToString(), "Data Source=local.db", Url}, ext.Seen)
+        Assert.True(host.InvoiceExtensionInitialized)
+        Assert.False(host.PaymentExtensionInitialized)
+        Assert.Equal({Records(0)}, ext.SelectedInvoiceGuids)
+        Assert.Equal({Records(1)}, ext.SelectedPaymentGuids)
+        Assert.Equal({"Export invoices"}, Captions(host.InvoiceRibbonButtons))
+        Assert.Equal({"Export payments"}, Captions(host.PaymentRibbonButtons))
+        Assert.Equal("Payments", host.PaymentRibbonPageGroupCaption)
+        Assert.Null(host.InvoiceContextMenuButton)
+        Assert.Equal("Refund", host.PaymentContextMenuButton.Caption)
+        Assert.True(host.ShowInvoiceExportColumn)
+        Assert.Equal("Exported", host.InvoiceExportColumnName)
+    End Sub
+
+    <Fact>
+    Public Sub NumberGeneratorsWorkBothWays()
+        Dim ext As New IndependentExtension() With {.NumberGenerator = New Counter("ext")}
+        Dim host = Independent(ext)
+
+        Assert.Equal("ext-T1", host.NumberGenerator.GenerateTrackingNumber())
+        Assert.Equal("ext-C2", host.NumberGenerator.GenerateCustomerAccountNumber())
+
+        Dim hostGenerator As New Counter("host")
+        host.NumberGenerator = hostGenerator
+        Assert.Equal("host-C1", ext.NumberGenerator.GenerateCustomerAccountNumber())
+        Assert.Equal("host-T2", ext.NumberGenerator.GenerateTrackingNumber())
+        Assert.Same(hostGenerator, host.NumberGenerator)
+    End Sub
+
+    <Fact>
+    Public Sub ServerAndClientFunctionsHandedInByTheHostReachTheExtension()
+        Dim ext As New TrackingExtension()
+        Dim host = Tracking(ext)
+        Dim server As New RecordingServerFunctions()
+        Dim client As New HostClientFunctions()
+        Dim user = Records(0), order = Records(1), day = New Date(2024, 3, 5)
+
+        host.ServerFunctions = server
+        host.ClientFunctions = client
+        Dim functions = ext.ServerFunctions
+
+        Assert.Equal("position", functions.GetCurrentUserPosition(user))
+        Assert.Equal({"first", "second"}, functions.GetUserPositions(user, day, day.AddDays(1)))
+        Assert.Equal("available", functions.GetUserAvailability(user))
+        Assert.True(functions.UpdateUserAvailability("busy"))
+        Assert.True(functions.UpdateUserPosition(user, 51.5D, -0.12D, day))
+        Assert.Equal(New Byte() {1, 2}, functions.GetOrderSignatures(order)(0))
+        Assert.Equal({$"GetCurrentUserPosition {user}", $"GetUserPositions {user} 2024-03-05 2024-03-06",
+                      $"GetUserAvailability {user}", "UpdateUserAvailability busy",
+                      $"UpdateUserPosition {user} 51.5 -0.12 2024-03-05", $"GetOrderSignatures {order}"}, server.Calls)
+        Assert.NotNull(ext.ClientFunctions)
+        Assert.Same(server, host.ServerFunctions)
+        Assert.Same(client, host.ClientFunctions)
+    End Sub
+
+End Class
