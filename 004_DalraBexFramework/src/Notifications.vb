@@ -70,6 +70,8 @@ Public Class Message
             Else
                 _Body = value
             End If
+            ' Send hands the message over as a MailMessage, which reads the base Body.
+            MyBase.Body = _Body
         End Set
         Get
             Return _Body

@@ -566,7 +566,7 @@ Public Class Branches
         Dim linkTable As String = LinkingTableNames(recordType)
         Dim linkTableIDColumnName As String = LinkingTableColumnNames(recordType)
         Using command As New SQLiteCommand(String.Format("
-                SELECT Branches.ID, Branches.Name, Branches.Color, Branches.LastModifiedBy, Branches.SyncVersion, Branches.Archived 
+                SELECT Branches.ID, Branches.Name, Branches.Color, Branches.LastModified, Branches.LastModifiedBy, Branches.SyncVersion, Branches.Archived 
                 FROM {0} 
                 LEFT JOIN Branches ON Branches.ID = {1}.BranchID
                 WHERE {2}.{3} = @ID  

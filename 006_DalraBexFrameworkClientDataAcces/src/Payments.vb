@@ -556,8 +556,9 @@ Public Class Payments
     End Function
 
     ''' <summary>
-    ''' From this code the result is CreditAdjustment for an existing payment with a positive
-    ''' amount and no invoice, and None otherwise.
+    ''' CreditAdjustment for an existing payment with a positive amount and no invoice,
+    ''' OverPayment for one that lifts its invoice's payments above the invoice total, and None
+    ''' otherwise.
     ''' </summary>
     Public Shared Function EvaluateType(ByRef connection As SQLiteConnection, ByVal paymentID As Guid) As Payment.Types
         If paymentID = Guid.Empty Then Throw New ArgumentNullException("paymentID")
@@ -566,6 +567,8 @@ Public Class Payments
         If RecordExists(paymentID, "Payments", True) Then
             If IsCreditPayment(connection, paymentID) Then
                 result = Payment.Types.CreditAdjustment
+            ElseIf IsExcessivePayment(connection, paymentID) Then
+                result = Payment.Types.OverPayment
             End If
         End If
         Return result

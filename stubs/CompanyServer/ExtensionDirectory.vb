@@ -23,9 +23,8 @@ Namespace CompanyServer
             Return False
         End Function
 
-        Public Function DeactivateExtension(key As String, accountID As Guid, clientID As Guid, productCode As Guid) As Boolean
-            Return False
-        End Function
+        Public Sub DeactivateExtension(key As String, accountID As Guid, clientID As Guid, productCode As Guid)
+        End Sub
 
         Public Function ExtensionPermissions(key As String, productCodes As String(), accountID As Guid, userID As Guid, clientID As Guid) As String()
             Return If(productCodes, {}).Select(Function(code) code & "," & False.ToString()).ToArray()

@@ -1,6 +1,11 @@
 ' Stands in for System.Data.SqlServerCe.SqlCeCommand (Microsoft SQL Server Compact): the command
-' runs as a System.Data.SQLite command on the connection's SQLite connection.
+' runs as a System.Data.SQLite command on the connection's SQLite connection. What SQLite lacks is
+' done here: TableDirect (a whole table, in the order of IndexName when set), the catalogue views
+' INFORMATION_SCHEMA.TABLES, COLUMNS and INDEXES (read from sqlite_master, names compared without
+' case as SQL Server Compact does), and SqlCeException for the provider's errors.
+Imports System.Collections.Generic
 Imports System.Data.SQLite
+Imports System.Text.RegularExpressions
 
 Namespace System.Data.SqlServerCe
 
@@ -9,6 +14,8 @@ Namespace System.Data.SqlServerCe
 
         Friend ReadOnly Inner As New SQLiteCommand()
         Private _connection As SqlCeConnection
+        Private _commandText As String = String.Empty
+        Private _commandType As CommandType = CommandType.Text
         Private ReadOnly _parameters As SqlCeParameterCollection
 
         Public Sub New()
@@ -27,10 +34,10 @@ Namespace System.Data.SqlServerCe
 
         Public Overrides Property CommandText As String
             Get
-                Return Inner.CommandText
+                Return _commandText
             End Get
             Set(value As String)
-                Inner.CommandText = value
+                _commandText = value
             End Set
         End Property
 
@@ -45,12 +52,17 @@ Namespace System.Data.SqlServerCe
 
         Public Overrides Property CommandType As CommandType
             Get
-                Return Inner.CommandType
+                Return _commandType
             End Get
             Set(value As CommandType)
-                Inner.CommandType = value
+                _commandType = value
             End Set
         End Property
+
+        ''' <summary>
+        ''' The index a TableDirect command reads the table through: the rows come in its order.
+        ''' </summary>
+        Public Property IndexName As String
 
         Public Overrides Property UpdatedRowSource As UpdateRowSource
             Get
@@ -115,20 +127,69 @@ Namespace System.Data.SqlServerCe
         End Sub
 
         Public Overrides Sub Prepare()
-            Inner.Prepare()
+            Execute(Function()
+                        Inner.Prepare()
+                        Return True
+                    End Function)
         End Sub
 
         Public Overrides Function ExecuteNonQuery() As Integer
-            Return Inner.ExecuteNonQuery()
+            Return Execute(Function() Inner.ExecuteNonQuery())
         End Function
 
         Public Overrides Function ExecuteScalar() As Object
-            Return Inner.ExecuteScalar()
+            Return Execute(Function() Inner.ExecuteScalar())
         End Function
 
         Protected Overrides Function ExecuteDbDataReader(behavior As CommandBehavior) As DbDataReader
-            Return Inner.ExecuteReader(behavior)
+            Return Execute(Function() New SqlCeDataReader(Inner.ExecuteReader(behavior)))
         End Function
+
+        ''' <summary>
+        ''' The SQLite reader reads forward only, which is how the result sets are read.
+        ''' </summary>
+        Public Function ExecuteResultSet(options As ResultSetOptions) As SqlCeResultSet
+            Return Execute(Function() New SqlCeResultSet(Inner.ExecuteReader()))
+        End Function
+
+        ''' <summary>
+        ''' Gives the SQLite command the statement SQL Server Compact would run, then runs it.
+        ''' </summary>
+        Private Function Execute(Of T)(run As Func(Of T)) As T
+            Try
+                Inner.CommandText = If(_commandType = CommandType.TableDirect, TableDirectQuery(), CatalogQuery(_commandText))
+                Return run()
+            Catch ex As SQLiteException
+                Throw New SqlCeException(ex)
+            End Try
+        End Function
+
+        Private Function TableDirectQuery() As String
+            Dim query As String = String.Format("SELECT * FROM [{0}]", _commandText)
+            If String.IsNullOrEmpty(IndexName) Then Return query
+
+            Dim columns As New List(Of String)
+            Using indexInfo As New SQLiteCommand("SELECT name FROM pragma_index_info(@index) ORDER BY seqno", Inner.Connection)
+                indexInfo.Parameters.AddWithValue("@index", IndexName)
+                Using reader As SQLiteDataReader = indexInfo.ExecuteReader()
+                    While reader.Read()
+                        columns.Add("[" & reader.GetString(0) & "]")
+                    End While
+                End Using
+            End Using
+
+            Return query & " ORDER BY " & String.Join(", ", columns)
+        End Function
+
+        Private Shared Function CatalogQuery(commandText As String) As String
+            Return Regex.Replace(commandText, "INFORMATION_SCHEMA\.(TABLES|COLUMNS|INDEXES)\b",
+                                 Function(view) CatalogViews(view.Groups(1).Value.ToUpperInvariant()), RegexOptions.IgnoreCase)
+        End Function
+
+        Private Shared ReadOnly CatalogViews As New Dictionary(Of String, String) From {
+            {"TABLES", "(SELECT name COLLATE NOCASE AS TABLE_NAME FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite!_%' ESCAPE '!')"},
+            {"COLUMNS", "(SELECT m.name COLLATE NOCASE AS TABLE_NAME, c.name COLLATE NOCASE AS COLUMN_NAME FROM sqlite_master m, pragma_table_info(m.name) c WHERE m.type = 'table')"},
+            {"INDEXES", "(SELECT tbl_name COLLATE NOCASE AS TABLE_NAME, name COLLATE NOCASE AS INDEX_NAME FROM sqlite_master WHERE type = 'index')"}}
 
         Protected Overrides Function CreateDbParameter() As DbParameter
             Return New SqlCeParameter()

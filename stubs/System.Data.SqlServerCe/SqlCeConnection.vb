@@ -55,7 +55,11 @@ Namespace System.Data.SqlServerCe
         End Sub
 
         Public Overrides Sub Open()
-            Inner.Open()
+            Try
+                Inner.Open()
+            Catch ex As SQLiteException
+                Throw New SqlCeException(ex)
+            End Try
         End Sub
 
         Public Overrides Sub Close()

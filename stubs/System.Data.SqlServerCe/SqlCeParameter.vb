@@ -17,6 +17,29 @@ Namespace System.Data.SqlServerCe
             Me.Value = value
         End Sub
 
+        Public Sub New(parameterName As String, dbType As SqlDbType)
+            Me.ParameterName = parameterName
+            Me.DbType = ToDbType(dbType)
+        End Sub
+
+        ''' <summary>
+        ''' The DbType that the SQLite parameter is given for a SQL Server type.
+        ''' </summary>
+        Private Shared Function ToDbType(type As SqlDbType) As DbType
+            Select Case type
+                Case SqlDbType.UniqueIdentifier : Return DbType.Guid
+                Case SqlDbType.BigInt : Return DbType.Int64
+                Case SqlDbType.Int : Return DbType.Int32
+                Case SqlDbType.SmallInt : Return DbType.Int16
+                Case SqlDbType.TinyInt : Return DbType.Byte
+                Case SqlDbType.Bit : Return DbType.Boolean
+                Case SqlDbType.Decimal : Return DbType.Decimal
+                Case SqlDbType.DateTime : Return DbType.DateTime
+                Case SqlDbType.Image : Return DbType.Binary
+                Case Else : Return DbType.String
+            End Select
+        End Function
+
         Public Overrides Property DbType As DbType
             Get
                 Return Inner.DbType

@@ -14,7 +14,7 @@ Public Class DataClassTests
     ''' A fresh data file with a logged-in user, as the program has after log-in. The user's
     ''' Permissions column lists the denied permission numbers (none: all allowed).
     ''' </summary>
-    Private Shared Function NewDataFileWithUser(ParamArray deniedPermissions As User.PermissionType()) As Guid
+    Friend Shared Function NewDataFileWithUser(ParamArray deniedPermissions As User.PermissionType()) As Guid
         TestDataFile.Create()
         Dim userID As Guid = Guid.NewGuid
         Using cn As SQLiteConnection = Connection.GetConnection()
@@ -29,7 +29,7 @@ Public Class DataClassTests
         Return userID
     End Function
 
-    Private Shared Sub Execute(sql As String, ParamArray values As Object())
+    Friend Shared Sub Execute(sql As String, ParamArray values As Object())
         Using cn As SQLiteConnection = Connection.GetConnection()
             Using command As New SQLiteCommand(sql, cn)
                 For index As Integer = 0 To values.Length - 1
