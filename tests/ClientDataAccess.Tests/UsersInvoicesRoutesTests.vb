@@ -286,7 +286,7 @@ Public Class UsersInvoicesRoutesTests
             Assert.Equal({second}, Branches.SelectAssignedRecordIDs(Branch.RecordType.CUSTOMERS, {first, second}))
             Dim assigned As Branch = Assert.Single(Branches.GetAssignedBranches(Branch.RecordType.CUSTOMERS, second))
             Assert.Equal("North", assigned.Name)
-            Assert.NotEqual(Date.MinValue, assigned.LastModified)
+            Assert.Equal(Branches.GetBranch(north.ID).LastModified, assigned.LastModified)
             Assert.Equal(Branch.Unclassified, Assert.Single(Branches.GetAssignedBranches(Branch.RecordType.CUSTOMERS, first)))
         Finally
             Branches.SwitchTo(userID, {Branch.Global.ID})
@@ -363,6 +363,7 @@ Public Class UsersInvoicesRoutesTests
         Dim invoice As Invoice = NewInvoice(customerID, NewOrder(35.5D))
         Dim first As Payment = NewPayment(customerID, invoice.ID, 30D)
         Dim second As Payment = NewPayment(customerID, invoice.ID, 10D)
+        ' Every invoiced order is in the local file, so the balance needs no missing-data host.
 
         Assert.Equal(Payment.Types.None, Payments.EvaluateType(first.ID))
         Assert.Equal(Payment.Types.OverPayment, Payments.EvaluateType(second.ID))
