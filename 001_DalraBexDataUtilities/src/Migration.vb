@@ -1021,6 +1021,7 @@ Public Module Migration
             Loop ' DataQueue
 
             ' Get both table schemas.
+            hasIncompatibleSchema = False
             Dim oldTable = DataFileMaintenance.GetTableSchema(readCommand, tableName)?.Tables(0)
             Dim newTable = DataFileMaintenance.GetTableSchema(s_writeEngine, tableName)?.Tables(0)
 

@@ -461,7 +461,8 @@ Public Class Synchronizer
         Dim lowestMissing As Long = Long.MaxValue
         Dim gone As New List(Of Guid)
         Using cn As SQLiteConnection = Connection.GetConnection
-            Using cm As New SQLiteCommand(String.Format("SELECT ID, IFNULL(SyncVersion, 0) FROM ""{0}"" WHERE ClientChanged IS NULL OR ClientChanged = 0", tableName), cn)
+            ' Only rows that came from the server (with a SyncVersion) can have been purged there.
+            Using cm As New SQLiteCommand(String.Format("SELECT ID, SyncVersion FROM ""{0}"" WHERE (ClientChanged IS NULL OR ClientChanged = 0) AND SyncVersion > 0", tableName), cn)
                 Dim localRows As New Dictionary(Of Guid, Long)
                 Using reader As SQLiteDataReader = cm.ExecuteReader
                     While reader.Read

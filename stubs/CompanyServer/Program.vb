@@ -197,6 +197,8 @@ Namespace CompanyServer
                     writer.WriteStartElement("soap", "Fault", SoapNamespace)
                     writer.WriteElementString("faultcode", code)
                     writer.WriteElementString("faultstring", message)
+                    ' Without detail a SOAP 1.1 fault reads as one of the headers.
+                    writer.WriteElementString("detail", String.Empty)
                     writer.WriteEndElement()
                 End Sub)
         End Function

@@ -1,3 +1,4 @@
+Imports DalraBex.DataUtilities
 Imports DalraBex.Extensions
 Imports DalraBex.Extensions.SDK
 
@@ -114,40 +115,34 @@ Public Class Counter
 End Class
 
 ''' <summary>
-''' The host's server functions, recording each call with its arguments.
+''' The host's server functions as a calling program hands them in: each call goes to 001's
+''' ExtensionServerFunctions, which asks the company server.
 ''' </summary>
-Public Class RecordingServerFunctions
+Public Class HostServerFunctions
     Implements HostViews.IServerFunctions
-    Public ReadOnly Calls As New List(Of String)
 
     Public Function GetCurrentUserPosition(userID As Guid) As Object Implements HostViews.IServerFunctions.GetCurrentUserPosition
-        Calls.Add("GetCurrentUserPosition " & userID.ToString())
-        Return "position"
+        Return ExtensionServerFunctions.GetCurrentUserPosition(userID)
     End Function
 
     Public Function GetUserAvailability(userID As Guid) As Object Implements HostViews.IServerFunctions.GetUserAvailability
-        Calls.Add("GetUserAvailability " & userID.ToString())
-        Return "available"
+        Return ExtensionServerFunctions.GetUserAvailability(userID)
     End Function
 
     Public Function GetUserPositions(userID As Guid, startDate As Date, endDate As Date) As Object() Implements HostViews.IServerFunctions.GetUserPositions
-        Calls.Add($"GetUserPositions {userID} {startDate:yyyy-MM-dd} {endDate:yyyy-MM-dd}")
-        Return {"first", "second"}
+        Return ExtensionServerFunctions.GetUserPositions(userID, startDate, endDate)
     End Function
 
     Public Function GetOrderSignatures(orderID As Guid) As Byte()() Implements HostViews.IServerFunctions.GetOrderSignatures
-        Calls.Add("GetOrderSignatures " & orderID.ToString())
-        Return {New Byte() {1, 2}}
+        Return ExtensionServerFunctions.GetOrderSignatures(orderID)
     End Function
 
     Public Function UpdateUserAvailability(availability As Object) As Boolean Implements HostViews.IServerFunctions.UpdateUserAvailability
-        Calls.Add("UpdateUserAvailability " & availability.ToString())
-        Return True
+        Return ExtensionServerFunctions.UpdateUserAvailability(availability)
     End Function
 
     Public Function UpdateUserPosition(userID As Guid, latitude As Decimal, longitude As Decimal, timestamp As Date) As Boolean Implements HostViews.IServerFunctions.UpdateUserPosition
-        Calls.Add($"UpdateUserPosition {userID} {latitude} {longitude} {timestamp:yyyy-MM-dd}")
-        Return True
+        Return ExtensionServerFunctions.UpdateUserPosition(userID, latitude, longitude, timestamp)
     End Function
 
     Public Property GetCurrentUserPositionDelegate As HostViews.IServerFunctions.GetCurrentUserPositionCallBack Implements HostViews.IServerFunctions.GetCurrentUserPositionDelegate

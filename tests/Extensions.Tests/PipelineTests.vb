@@ -1,3 +1,4 @@
+Imports DalraBex.DataUtilities
 Imports Xunit
 
 ''' <summary>
@@ -75,30 +76,30 @@ Public Class PipelineTests
         Assert.Same(hostGenerator, host.NumberGenerator)
     End Sub
 
+    ' E3: the host hands in server functions backed by 001's ExtensionServerFunctions; what the
+    ' extension updates through them is kept by the company server and read back from it.
     <Fact>
-    Public Sub ServerAndClientFunctionsHandedInByTheHostReachTheExtension()
-        Dim ext As New TrackingExtension()
-        Dim host = Tracking(ext)
-        Dim server As New RecordingServerFunctions()
-        Dim client As New HostClientFunctions()
-        Dim user = Records(0), order = Records(1), day = New Date(2024, 3, 5)
+    Public Sub ServerFunctionsHandedInByTheHostReachTheCompanyServer()
+        Dim user = Records(0), order = Records(1), day = New Date(2024, 3, 5, 9, 30, 0, DateTimeKind.Utc)
+        Using server As New StubServer($"INSERT INTO OrderSignatures VALUES ('{order}', X'0102');")
+            Properties.WS = New DalraBexMS.CompanyAdminService(server.Url)
+            Dim ext As New TrackingExtension()
+            Dim host = Tracking(ext)
+            host.ServerFunctions = New HostServerFunctions()
+            host.ClientFunctions = New HostClientFunctions()
+            Dim functions = ext.ServerFunctions
 
-        host.ServerFunctions = server
-        host.ClientFunctions = client
-        Dim functions = ext.ServerFunctions
+            Assert.True(functions.UpdateUserPosition(user, 51.5D, -0.12D, day))
+            Assert.True(functions.UpdateUserAvailability(New With {.ID = Guid.NewGuid(), .UserID = user, .IsAvailable = False, .CurrentStatus = "On route",
+                .LastStatusChange = day, .NextAvailabilityChange = day.AddHours(2), .Latitude = 51.5D, .Longitude = -0.12D}))
 
-        Assert.Equal("position", functions.GetCurrentUserPosition(user))
-        Assert.Equal({"first", "second"}, functions.GetUserPositions(user, day, day.AddDays(1)))
-        Assert.Equal("available", functions.GetUserAvailability(user))
-        Assert.True(functions.UpdateUserAvailability("busy"))
-        Assert.True(functions.UpdateUserPosition(user, 51.5D, -0.12D, day))
-        Assert.Equal(New Byte() {1, 2}, functions.GetOrderSignatures(order)(0))
-        Assert.Equal({$"GetCurrentUserPosition {user}", $"GetUserPositions {user} 2024-03-05 2024-03-06",
-                      $"GetUserAvailability {user}", "UpdateUserAvailability busy",
-                      $"UpdateUserPosition {user} 51.5 -0.12 2024-03-05", $"GetOrderSignatures {order}"}, server.Calls)
-        Assert.NotNull(ext.ClientFunctions)
-        Assert.Same(server, host.ServerFunctions)
-        Assert.Same(client, host.ClientFunctions)
+            Dim position = functions.GetCurrentUserPosition(user), availability = functions.GetUserAvailability(user)
+            Assert.Equal((51.5D, -0.12D), (CDec(position.Latitude), CDec(position.Longitude)))
+            Assert.Single(functions.GetUserPositions(user, day.AddDays(-1), day.AddDays(1)))
+            Assert.Equal(("On route", False, day.AddHours(2)), (CStr(availability.CurrentStatus), CBool(availability.IsAvailable), CDate(availability.NextAvailabilityChange).ToUniversalTime()))
+            Assert.Equal(New Byte() {1, 2}, functions.GetOrderSignatures(order).Single())
+            Assert.NotNull(ext.ClientFunctions)
+        End Using
     End Sub
 
 End Class

@@ -1,3 +1,4 @@
+Imports System.Data.SqlServerCe
 Imports System.IO
 Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
@@ -18,6 +19,11 @@ Public Class MigrationTests
         OldDataFiles.AddTable(ConnectionPool.ConnectionString, "CompanySettings",
                               {"ID", Guid.NewGuid, "Name", "ArchiveDate", "Value", "2020-03-01", "Archived", False})
         OldDataFiles.AddTable(ConnectionPool.ConnectionString, "LocalSettings", {"Name", "LastUser", "Value", "ann"})
+        ' A table of an older layout, without columns of the new one, is left out; the tables read after it still move.
+        Using cn As New SqlCeConnection(ConnectionPool.ConnectionString), command As New SqlCeCommand("CREATE TABLE CompanyNames (ID UNIQUEIDENTIFIER)", cn)
+            cn.Open()
+            command.ExecuteNonQuery()
+        End Using
 
         Dim migrating As Task(Of Integer) = DataMigration.MigrateDataFileAsync(Engine.SQLCE, Engine.SQLite)
         Assert.Same(migrating, Await Task.WhenAny(migrating, Task.Delay(TimeSpan.FromMinutes(2))))

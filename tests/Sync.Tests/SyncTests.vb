@@ -47,8 +47,8 @@ Public Class SyncTests
     Private Shared Sub Use(file As String)
         Connection.ConnectionString = "Data Source=" & file
         Properties.MaxSyncVersions.Clear()
-        Using connection As SQLiteConnection = Connection.GetConnection()
-            Using command As New SQLiteCommand("SELECT ID FROM Users", connection)
+        Using cn As SQLiteConnection = Connection.GetConnection()
+            Using command As New SQLiteCommand("SELECT ID FROM Users", cn)
                 Dim userID As Object = command.ExecuteScalar()
                 If userID IsNot Nothing Then
                     UserPermissions.CurrentUserID = CType(userID, Guid)
@@ -59,8 +59,8 @@ Public Class SyncTests
     End Sub
 
     Private Shared Sub Execute(sql As String, ParamArray values As Object())
-        Using connection As SQLiteConnection = Connection.GetConnection()
-            Using command As New SQLiteCommand(sql, connection)
+        Using cn As SQLiteConnection = Connection.GetConnection()
+            Using command As New SQLiteCommand(sql, cn)
                 For index As Integer = 0 To values.Length - 1
                     command.Parameters.AddWithValue("@p" & index, values(index))
                 Next
