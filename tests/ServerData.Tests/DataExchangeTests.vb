@@ -66,4 +66,58 @@ Public Class DataExchangeTests
         Assert.Equal(ExchangeResult.Success, updated.Result)
     End Sub
 
+    ' A queued order object is sent by the worker: it gets a new shared ID, the receiver and the
+    ' partner's tracking number, and DataExchanged carries both numbers.
+    <Fact>
+    Public Sub AQueuedOrderGetsThePartnersTrackingNumber()
+        Dim order As Order = New Orders().GetOrder(_orderID)
+        Dim exchanged As DataExchange.DataExchangedEventArgs = Nothing
+        Using done As New ManualResetEventSlim()
+            Dim handler As DataExchange.DataExchangedEventHandler = Sub(sender, e)
+                                                                         exchanged = e
+                                                                         done.Set()
+                                                                     End Sub
+            AddHandler DataExchange.DataExchanged, handler
+            DataExchange.QueueSendOrderToPartner(_partner.UserID, order)
+            done.Wait(TimeSpan.FromSeconds(30))
+            RemoveHandler DataExchange.DataExchanged, handler
+        End Using
+
+        Assert.Equal("5001", order.OutgoingTrackingNumber)
+        Assert.Equal(_partner.ID, order.PartnerAccountReceiverID)
+        Assert.NotEqual(Guid.Empty, order.PartnerAccountSharedID)
+        Assert.Equal({"5001", "L-1"}, {exchanged.Tags(0)("RemoteTrackingNumber"), exchanged.Tags(0)("LocalTrackingNumber")})
+    End Sub
+
+    ' The server's refusals stop the send; nothing of it stays in the local file.
+    <Theory>
+    <InlineData("NOBODY", "shared secret", "not a valid partnership")>
+    <InlineData("PARTNER1", "wrong secret", "not authorized")>
+    Public Sub ARefusedSendThrowsAndIsRolledBack(companyID As String, key As String, message As String)
+        _partner.CompanyID = companyID
+        _partner.AuthorizationKey = key.ToSecureString
+        Partners.UpdateAccount(_partner, False)
+
+        Dim refused = Assert.Throws(Of DataExchange.DataExchangeException)(Function() DataExchange.SendDataToPartner(_partner.UserID, RecordType.Order, _orderID))
+
+        Assert.Contains(message, refused.Message)
+        Assert.Equal(_orderID, refused.RecordID)
+        Assert.IsType(Of DBNull)(Local("SELECT PartnerAccountSharedID FROM Tracking WHERE ID = @p0", _orderID))
+    End Sub
+
+    <Fact>
+    Public Sub AnOrderIsSharedOnlyOnce()
+        DataExchange.SendDataToPartner(_partner.UserID, RecordType.Order, _orderID)
+
+        Dim refused = Assert.Throws(Of DataExchange.DataExchangeException)(Function() DataExchange.SendDataToPartner(_partner.UserID, RecordType.Order, _orderID))
+
+        Assert.Contains("already been shared", refused.Message)
+    End Sub
+
+    <Fact>
+    Public Sub OnlyAPartnersUserSendsAnything()
+        Assert.Empty(DataExchange.SendDataToPartner(Properties.CurrentUserID, RecordType.Order, _orderID))
+        Assert.IsType(Of DBNull)(Local("SELECT PartnerAccountSharedID FROM Tracking WHERE ID = @p0", _orderID))
+    End Sub
+
 End Class
