@@ -357,8 +357,8 @@ Public Module DataFileMaintenance
 
     ''' <summary>
     ''' The shipped schema, one empty table per table of the company data file. Without
-    ''' includeLocalTables the tables kept on this computer only (those with no SyncVersion) are
-    ''' left out.
+    ''' includeLocalTables the tables kept on this computer only (those with no SyncVersion) and
+    ''' the local ClientChanged marker are left out.
     ''' </summary>
     Public Function GetSchemaDataSet(ByVal includeLocalTables As Boolean) As DataSet
         Dim schema As New DataSet
@@ -379,6 +379,7 @@ Public Module DataFileMaintenance
                 For Each tableName As String In tableNames
                     Using tableSchema As DataSet = GetTableSchema(command, tableName)
                         If includeLocalTables OrElse tableSchema.Tables(0).Columns.Contains("SyncVersion") Then
+                            If Not includeLocalTables AndAlso tableSchema.Tables(0).Columns.Contains("ClientChanged") Then tableSchema.Tables(0).Columns.Remove("ClientChanged")
                             schema.Merge(tableSchema)
                         End If
                     End Using

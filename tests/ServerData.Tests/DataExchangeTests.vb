@@ -18,10 +18,11 @@ Public Class DataExchangeTests
 
     Private ReadOnly _partner As New PartnershipAccount With {.ID = Guid.NewGuid, .Name = "Partner Couriers", .CompanyID = "PARTNER1", .UserID = Guid.NewGuid, .AuthorizationKey = "shared secret".ToSecureString, .LastModified = Date.Now}
     Private ReadOnly _orderID As Guid = Guid.NewGuid
+    Private ReadOnly _folder As String
     Private ReadOnly _server As StubServer
 
     Public Sub New()
-        TestDataFile.Create()
+        _folder = TestDataFile.Create()
         SignIn("")
         Partners.UpdateAccount(_partner, True)
         Local("INSERT INTO Tracking (ID, OrderID, ItemDescription) VALUES (@p0, 'L-1', 'Documents')", _orderID)
@@ -37,6 +38,7 @@ Public Class DataExchangeTests
     Public Sub Dispose() Implements IDisposable.Dispose
         _server.Dispose()
         Connection.ClearAllPools()
+        IO.Directory.Delete(_folder, True)
     End Sub
 
     ' U4: a stored order goes to the partner, whose new tracking number is stored on it; a status

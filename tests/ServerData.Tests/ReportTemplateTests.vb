@@ -11,10 +11,11 @@ Imports ReportType = DalraBex.DataUtilities.LocalReportStorage.ReportType
 Public Class ReportTemplateTests
     Implements IDisposable
 
+    Private ReadOnly _folder As String
     Private ReadOnly _server As StubServer
 
     Public Sub New()
-        TestDataFile.Create()
+        _folder = TestDataFile.Create()
         SignIn("")
         Properties.IsOffline = False
         _server = New StubServer()
@@ -24,6 +25,7 @@ Public Class ReportTemplateTests
     Public Sub Dispose() Implements IDisposable.Dispose
         _server.Dispose()
         Connection.ClearAllPools()
+        IO.Directory.Delete(_folder, True)
     End Sub
 
     ' U7: add, rename, update, publish and delete a template; synchronising brings the published

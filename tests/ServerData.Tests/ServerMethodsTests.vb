@@ -14,10 +14,11 @@ Public Class ServerMethodsTests
     Private ReadOnly _orderID As Guid = Guid.NewGuid
     Private ReadOnly _modifierID As Guid = Guid.NewGuid
     Private ReadOnly _customerID As Guid = Guid.NewGuid
+    Private ReadOnly _folder As String
     Private ReadOnly _server As StubServer
 
     Public Sub New()
-        TestDataFile.Create()
+        _folder = TestDataFile.Create()
         SignIn("")
         DataAccess.MissingDataHost = New ServerDataHost()
         _server = New StubServer(ServerTables("Tracking", "TrackingModifiers", "TrackingModifiersCustomInput", "UserFields", "Invoices", "Payments") & String.Format(
@@ -34,6 +35,7 @@ Public Class ServerMethodsTests
         DataAccess.MissingDataHost = Nothing
         _server.Dispose()
         Connection.ClearAllPools()
+        IO.Directory.Delete(_folder, True)
     End Sub
 
     ' U3: an order known only to the server comes back as a Framework Order with its modifier
