@@ -29,17 +29,6 @@ Public Class DataClassTests
         Return userID
     End Function
 
-    Friend Shared Sub Execute(sql As String, ParamArray values As Object())
-        Using cn As SQLiteConnection = Connection.GetConnection()
-            Using command As New SQLiteCommand(sql, cn)
-                For index As Integer = 0 To values.Length - 1
-                    command.Parameters.AddWithValue("@p" & index, values(index))
-                Next
-                command.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
-
     Private Shared Function NewZone(name As String, zipCodes As String, cities As String, polygon As String) As Zone
         Dim zone As New Zone With {.ID = Guid.NewGuid, .Name = name, .ZipCodes = zipCodes, .Cities = cities, .PolygonPoints = polygon, .Created = Now, .LastModified = Now}
         Call New Zones().CreateItem(zone)

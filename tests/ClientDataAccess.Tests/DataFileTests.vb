@@ -10,17 +10,6 @@ Imports Xunit
 <Collection(TestDataFile.CollectionName)>
 Public Class DataFileTests
 
-    Private Shared Sub Execute(sql As String, ParamArray values As Object())
-        Using cn As SQLiteConnection = Connection.GetConnection()
-            Using command As New SQLiteCommand(sql, cn)
-                For index As Integer = 0 To values.Length - 1
-                    command.Parameters.AddWithValue("@p" & index, values(index))
-                Next
-                command.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
-
     <Fact>
     Public Sub D1_NewDataFileKeepsLocalLoginAndCompanySettings()
         TestDataFile.Create()

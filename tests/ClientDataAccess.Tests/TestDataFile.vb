@@ -30,6 +30,20 @@ Friend Module TestDataFile
     End Function
 
     ''' <summary>
+    ''' Runs one statement on the data file; values go in as @p0, @p1...
+    ''' </summary>
+    Public Sub Execute(sql As String, ParamArray values As Object())
+        Using cn As SQLiteConnection = Connection.GetConnection()
+            Using command As New SQLiteCommand(sql, cn)
+                For index As Integer = 0 To values.Length - 1
+                    command.Parameters.AddWithValue("@p" & index, values(index))
+                Next
+                command.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Built as the program builds its SQLite connection strings (see LocalReportStorage): with
     ''' write-ahead logging one connection can write while another is still reading.
     ''' </summary>

@@ -18,10 +18,6 @@ Public Class UsersInvoicesRoutesTests
         Return DataClassTests.NewDataFileWithUser(deniedPermissions)
     End Function
 
-    Private Shared Sub Execute(sql As String, ParamArray values As Object())
-        DataClassTests.Execute(sql, values)
-    End Sub
-
     Private Shared Function Rows(sql As String, ParamArray values As Object()) As DataRowCollection
         Dim table As New DataTable
         Using cn As SQLiteConnection = Connection.GetConnection()

@@ -6,7 +6,7 @@ Imports Xunit
 ''' server stand-in, which never grants an activation) and falls back to the local cache when the
 ''' directory cannot be reached.
 ''' </summary>
-<Collection(LocalDataFile.CollectionName)>
+<Collection(TestDataFile.CollectionName)>
 Public Class ExtensionActivationTests
 
     ''' <summary>

@@ -8,7 +8,7 @@ Imports Xunit
 ''' U5 geocoding and routing. Addresses are geocoded by the Google Maps stand-in, which answers
 ''' from a gazetteer file that the test writes and names in GOOGLE_MAPS_GAZETTEER.
 ''' </summary>
-<Collection(LocalDataFile.CollectionName)>
+<Collection(TestDataFile.CollectionName)>
 Public Class GeocodingTests
 
     Private Shared Function NewLocation(address1 As String) As Destination

@@ -58,17 +58,6 @@ Public Class SyncTests
         End Using
     End Sub
 
-    Private Shared Sub Execute(sql As String, ParamArray values As Object())
-        Using cn As SQLiteConnection = Connection.GetConnection()
-            Using command As New SQLiteCommand(sql, cn)
-                For index As Integer = 0 To values.Length - 1
-                    command.Parameters.AddWithValue("@p" & index, values(index))
-                Next
-                command.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
-
     Private Shared Function Sync(file As String) As SyncManager
         Use(file)
         Dim manager As New SyncManager(Nothing, Guid.NewGuid)
