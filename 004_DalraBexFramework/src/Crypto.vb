@@ -333,9 +333,9 @@ Public Module Crypto
         ''' </summary>
         Base64 = DES
         ''' <summary>
-        ''' AES text (EncryptAES/DecryptAES), which is Base64: the same as AES.
+        ''' Text of EncryptToBase64String/DecryptFromBase64String, as Partners reads and writes it: the same as Base64.
         ''' </summary>
-        AES_Base64 = AES
+        AES_Base64 = Base64
         ''' <summary>
         ''' AES text carried as its UTF-8 bytes.
         ''' </summary>

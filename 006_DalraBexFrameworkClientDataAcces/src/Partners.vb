@@ -291,7 +291,7 @@ Public Class Partners
         Return New PartnershipKey With {
             .ID = If(dataRow.Table.Columns.Contains("ID"), dataRow.GetGuidOrDefault("ID"), Guid.Empty),
             .IsEnabled = If(dataRow.Table.Columns.Contains("Enabled"), dataRow.GetBooleanOrDefault("Enabled"), False),
-            .AuthorizationKey = If(dataRow.Table.Columns.Contains("AuthorizationKey"), dataRow.GetEncryptedStringOrDefault("AuthorizationKey", AUTHORIZATION_ENCRYPTION_KEY, Crypto.EncryptionMethod.Base64), Nothing).ToSecureString,
+            .AuthorizationKey = If(dataRow.Table.Columns.Contains("AuthorizationKey"), dataRow.GetEncryptedStringOrDefault("AuthorizationKey", AUTHORIZATION_ENCRYPTION_KEY, AUTHORIZATION_ENCRYPTION_METHOD), Nothing).ToSecureString,
             .CompanyID = If(dataRow.Table.Columns.Contains("CompanyID"), dataRow.GetStringOrDefault("CompanyID"), Nothing),
             .CustomerID = If(dataRow.Table.Columns.Contains("CustomerID"), dataRow.GetGuidOrDefault("CustomerID"), Guid.Empty),
             .Name = If(dataRow.Table.Columns.Contains("Name"), dataRow.GetStringOrDefault("Name"), Nothing),
@@ -309,7 +309,7 @@ Public Class Partners
             .Name = dataReader.GetStringOrDefault("Name"),
             .CompanyID = dataReader.GetStringOrDefault("CompanyID"),
             .UserID = dataReader.GetGuidOrDefault("UserID"),
-            .AuthorizationKey = dataReader.GetEncryptedStringOrDefault("AuthorizationKey", AUTHORIZATION_ENCRYPTION_KEY, Crypto.EncryptionMethod.Base64).ToSecureString,
+            .AuthorizationKey = dataReader.GetEncryptedStringOrDefault("AuthorizationKey", AUTHORIZATION_ENCRYPTION_KEY, AUTHORIZATION_ENCRYPTION_METHOD).ToSecureString,
             .LastModified = dataReader.GetDateTimeOrDefault("LastModified").ToLocalTime,
             .SyncVersion = dataReader.GetLongOrDefault("SyncVersion"),
             .Archived = dataReader.GetBooleanOrDefault("Archived"),
