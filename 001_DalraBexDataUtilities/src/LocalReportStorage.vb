@@ -601,7 +601,7 @@ Public Module LocalReportStorage
 
 			' Can't find the report - add it with no template.
 			If (Not UserPermissions.IsPermissionDenied(Nothing, User.PermissionType.AddReportCustomization)) Then
-				AddReport(connection, reportDisplayName, GetReportType(reportDataType.Name), Properties.CurrentVersionNumber, Nothing)
+				AddReport(connection, reportDisplayName, GetReportType(reportDataType), Properties.CurrentVersionNumber, Nothing)
 				' The lookup is repeated on a new connection through the other overload. The row
 				' inserted just above is found by its display name.
 				Return (GetOrAddReportTemplateID(reportDataType, reportDisplayName))

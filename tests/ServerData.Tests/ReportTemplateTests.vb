@@ -80,6 +80,18 @@ Public Class ReportTemplateTests
         Assert.Empty(LocalReportStorage.GetReports())
     End Sub
 
+    ' A report shown before it has a template gets a placeholder row, of the kind its report class names.
+    <Fact>
+    Public Sub AMissingTemplateIsAddedWithTheKindOfItsReportClass()
+        Dim id As Guid = LocalReportStorage.GetOrAddReportTemplateID(GetType(rptInvoice), "Billing: Invoice (Ours)")
+
+        Assert.Equal(id, LocalReportStorage.GetOrAddReportTemplateID(GetType(rptInvoice), "Billing: Invoice (Ours)"))
+        Assert.Equal(ReportType.InvoiceStandard, LocalReportStorage.GetReportData(id).ReportType)
+    End Sub
+
+    Private Class rptInvoice
+    End Class
+
     ' Without the report permissions (create 48, edit 49, delete 50, publish 56) nothing changes,
     ' locally or on the server.
     <Fact>
