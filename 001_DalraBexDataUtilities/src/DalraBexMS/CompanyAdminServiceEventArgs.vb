@@ -18,7 +18,7 @@ Namespace DalraBex.DataUtilities.DalraBexMS
     Public Delegate Sub TokenRegeneratedEventHandler(ByVal sender As Object, ByVal e As System.EventArgs)
     
     ''' <summary>
-    ''' Base of the event arguments of every CompanyAdminService operation that returns a value:
+    ''' Base of the event arguments of every CompanyAdminService and OTCD Service operation that returns a value:
     ''' Result is the value from the reply, or throws the call's error (InvalidOperationException
     ''' when the call was cancelled) instead of returning it.
     ''' </summary>

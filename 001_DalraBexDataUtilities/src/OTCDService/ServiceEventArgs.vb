@@ -4,32 +4,9 @@ Option Explicit On
 Imports System
 Imports System.ComponentModel
 Imports System.Data
+Imports DalraBex.DataUtilities.DalraBexMS
 
 Namespace DalraBex.DataUtilities.OTCDService
-    
-    ''' <summary>
-    ''' Base of the event arguments of every Service operation that returns a value: Result is
-    ''' the value from the reply, or throws the call's error (InvalidOperationException when the
-    ''' call was cancelled) instead of returning it.
-    ''' </summary>
-    Public MustInherit Class ResultCompletedEventArgs(Of T)
-        Inherits System.ComponentModel.AsyncCompletedEventArgs
-        
-        Private results() As Object
-        
-        Protected Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
-            MyBase.New(exception, cancelled, userState)
-            Me.results = results
-        End Sub
-        
-        '''<remarks/>
-        Public ReadOnly Property Result() As T
-            Get
-                Me.RaiseExceptionIfNecessary
-                Return CType(Me.results(0),T)
-            End Get
-        End Property
-    End Class
     
     '''<remarks/>
     Public Delegate Sub AddGeocodingFailureCompletedEventHandler(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
