@@ -677,6 +677,8 @@ Public Class User
                         retStrings.Add("- Microsoft SQL Server database transfer: Yes")
                     Case PermissionType.MicrosoftAccessTransfers
                         retStrings.Add("- Microsoft Access database transfer: Yes")
+                    Case PermissionType.EditCustomerLocationAssignment
+                        retStrings.Add("- Edit customer location assignments: Yes")
                 End Select
             Else
                 ' Here the code is zero or positive, so Math.Abs leaves it unchanged. Zero, and
@@ -808,6 +810,8 @@ Public Class User
                         retStrings.Add("- Microsoft SQL Server database transfer: No")
                     Case PermissionType.MicrosoftAccessTransfers
                         retStrings.Add("- Microsoft Access database transfer: No")
+                    Case PermissionType.EditCustomerLocationAssignment
+                        retStrings.Add("- Edit customer location assignments: No")
                 End Select
             End If
         Next

@@ -374,6 +374,7 @@ Public Class PriceSets
                             command.ExecuteNonQuery()
                         Next
                         transaction.Commit()
+                        Cache.RemoveItem(String.Format("PriceSets.LoadPriceSetSelectedZones.{0}", priceSet.ID))
                     End Using
                 End Using
             End Using

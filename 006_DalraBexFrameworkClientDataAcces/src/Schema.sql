@@ -455,7 +455,7 @@ CREATE TABLE IF NOT EXISTS PriceSetSelectedZones (
     ID GUID NOT NULL PRIMARY KEY,
     PriceSetID GUID,
     ZoneID GUID,
-    Selected BOOLEAN,
+    Selected BOOLEAN DEFAULT 1,
     LastModified DATE,
     Archived BOOLEAN,
     SyncVersion BIGINT,

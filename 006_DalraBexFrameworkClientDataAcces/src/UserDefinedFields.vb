@@ -221,7 +221,7 @@ Partial Public Class UserDefinedFields
                         ElseIf columnName.StartsWith("Decimal") Then
                             returnItem.ValueAsDouble = reader.GetDoubleOrDefault(columnName)
                         ElseIf columnName.StartsWith("DateTime") Then
-                            returnItem.ValueAsDate = reader.GetDateTimeOrDefault(columnName)
+                            returnItem.ValueAsDate = reader.GetDateTimeOrDefault(columnName).ToLocalTime
                         End If
                     End If
                 End While

@@ -35,6 +35,7 @@ Public Module UserPermissions
             {User.PermissionType.VehiclesDelete, "Delete vehicles"},
             {User.PermissionType.ZonesDelete, "Delete zones"},
             {User.PermissionType.CustomersEdit, "Edit customers"},
+            {User.PermissionType.EditCustomerLocationAssignment, "Edit customer location assignments"},
             {User.PermissionType.InvoicesEdit, "Edit invoices"},
             {User.PermissionType.LocationsEdit, "Edit locations"},
             {User.PermissionType.PriceModifiersEdit, "Edit price modifiers"},

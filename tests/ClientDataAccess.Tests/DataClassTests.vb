@@ -5,7 +5,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Jobs D2-D6 through the data classes on a fresh local data file, then the rules they rest on:
-''' a stale SyncVersion is refused and an action without permission is refused.
+''' a stale SyncVersion is refused, an action without permission is refused, and a price set's
+''' zones are found as used and read back at once after a save.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
 Public Class DataClassTests
@@ -150,6 +151,23 @@ Public Class DataClassTests
     End Sub
 
     <Fact>
+    Public Sub PriceSetUsingAZoneIsFoundAndItsNewZonesAreReadBackAtOnce()
+        NewDataFileWithUser()
+        Dim north As Zone = NewZone("North", "1", "", "")
+        Dim south As Zone = NewZone("South", "2", "", "")
+        Dim access As New PriceSets
+        Dim priceSet As New PriceSet With {.ID = Guid.NewGuid, .Name = "Rush", .SelectedZones = New List(Of Zone) From {north},
+                                           .SelectedModifiers = New List(Of AccessorialItem), .Schedule = New PriceSetSchedule}
+        access.UpdatePriceSet(priceSet, -1, False)
+
+        Assert.Equal(priceSet.ID, Assert.Single(New Zones().PriceSetsUsingZone(north.ID)).ID)
+        Dim stored As PriceSet = access.GetPriceSet(priceSet.ID)
+        stored.SelectedZones = New List(Of Zone) From {south}
+        access.UpdatePriceSet(stored, -1, False)
+        Assert.Equal(south.ID, Assert.Single(access.GetPriceSet(priceSet.ID).SelectedZones).ID)
+    End Sub
+
+    <Fact>
     Public Sub ActionWithoutPermissionIsRefused()
         NewDataFileWithUser(User.PermissionType.AddCustomers)
         Dim id As Guid = Guid.NewGuid
@@ -157,6 +175,20 @@ Public Class DataClassTests
         Customers.CreateCustomer(id)
 
         Assert.False(DataAccess.RecordExists(id, "Customers", True))
+    End Sub
+
+    <Fact>
+    Public Sub LinkWithoutTheLocationAssignmentPermissionIsRefused()
+        NewDataFileWithUser(User.PermissionType.EditCustomerLocationAssignment)
+        Dim customerID As Guid = Guid.NewGuid
+        Customers.CreateCustomer(customerID)
+        Dim access As New Locations
+        Dim location As New Destination With {.ID = Guid.NewGuid, .CompanyName = "Depot", .LastModified = Now}
+        access.CreateItem(location)
+
+        access.UpdateLinkedCustomerIDs(location.ID, New List(Of Guid) From {customerID})
+
+        Assert.Empty(access.GetLinkedCustomerIDs(location.ID))
     End Sub
 
 End Class

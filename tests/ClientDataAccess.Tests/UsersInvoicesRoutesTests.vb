@@ -8,8 +8,8 @@ Imports Xunit
 ''' <summary>
 ''' Jobs D7-D17 through the data classes on a fresh local data file (users and pay, vehicles,
 ''' invoices, payments, routes, statuses, user-defined fields, workflow, partners, branches and
-''' orders), then the rules they rest on: stored permission numbers, invoice totals, overpayment,
-''' branch filtering and sharing an order once.
+''' orders), then the rules they rest on: stored permission numbers, user-defined dates kept in
+''' UTC, invoice totals, overpayment, branch filtering and sharing an order once.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
 Public Class UsersInvoicesRoutesTests
@@ -223,6 +223,30 @@ Public Class UsersInvoicesRoutesTests
         Assert.Equal({"Department", "Pallets"}, stored.Select(Function(x) x.Label))
         Assert.Equal("Sales", stored(0).ValueAsString)
         Assert.Equal(4.0, stored(1).ValueAsDouble)
+    End Sub
+
+    <Fact>
+    Public Sub UserDefinedDateIsReadBackAsEntered()
+        ' The file keeps UTC; outside UTC a date read back without conversion would move.
+        Dim zone As String = Environment.GetEnvironmentVariable("TZ")
+        Environment.SetEnvironmentVariable("TZ", "America/New_York")
+        TimeZoneInfo.ClearCachedData()
+        Try
+            NewDataFileWithUser()
+            Dim access As New UserDefinedFields
+            access.SaveColumnSetup(UserDefinedField.RecordTypes.Tracking, New List(Of UserDefinedField) From {
+                New UserDefinedField With {.DatabaseColumnName = "DateTime1", .IsActive = True, .Label = "Collected"}})
+            Dim orderID As Guid = Guid.NewGuid
+            Dim fields As List(Of UserDefinedField) = access.GetItems(orderID, UserDefinedField.RecordTypes.Tracking, True)
+            fields(0).ValueAsDate = #1/5/2026 2:00:00 PM#
+
+            access.UpdateItem(orderID, UserDefinedField.RecordTypes.Tracking, fields)
+
+            Assert.Equal(#1/5/2026 2:00:00 PM#, access.GetItems(orderID, UserDefinedField.RecordTypes.Tracking, True)(0).ValueAsDate)
+        Finally
+            Environment.SetEnvironmentVariable("TZ", zone)
+            TimeZoneInfo.ClearCachedData()
+        End Try
     End Sub
 
     <Fact>
