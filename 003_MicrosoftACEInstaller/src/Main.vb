@@ -49,7 +49,7 @@ Module Main
     End Property
 
     Private Sub LaunchInstall()
-        If Is64BitProcess AndAlso My.Computer.Registry.GetValue(x64KeyPath, x64Key, Nothing) = Nothing Then
+        If Is64BitProcess AndAlso ReadValue() = Nothing Then
             ' x86 office is detected
             ' making sure we can delete the reg key later
             x86OfficeDetected = True
@@ -62,7 +62,7 @@ Module Main
         p.WaitForExit()
 
         ' Remove the value only if it was absent before the install and exists now.
-        If x86OfficeDetected AndAlso My.Computer.Registry.GetValue(x64KeyPath, x64Key, Nothing) <> Nothing Then
+        If x86OfficeDetected AndAlso ReadValue() <> Nothing Then
             DeleteKey()
         End If
 
@@ -71,6 +71,13 @@ Module Main
         Catch
         End Try
     End Sub
+
+    Private Function ReadValue() As Object
+        ' The key is opened afresh and closed for each read, so the value the install wrote is seen.
+        Using key = My.Computer.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Office\14.0\Common\FilesPaths")
+            Return key?.GetValue(x64Key)
+        End Using
+    End Function
 
     Private Sub DeleteKey()
         Try

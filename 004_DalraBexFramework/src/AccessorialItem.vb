@@ -1470,22 +1470,23 @@ QuantityCalculation:
                 Return String.Format("[{0:0.####}]", [End])
             End Get
             Set(value As String)
-                ' Takes the same "(20)" or "[20]" shapes as the getter writes and picks the new
-                ' Behavior by the same bracket and flag tests as FormattedStart.
+                ' Takes the same "(20)" or "[20]" shapes as the getter writes: keeps the current lower
+                ' flag and sets the upper one from the opening bracket, "(" exclusive and "["
+                ' inclusive, and needs a lower flag already set. A plain number changes End only.
                 Select Case True
-                    Case value.StartsWith(SYMBOL_EXCLUSIVE_LOWER) AndAlso Not value.EndsWith(SYMBOL_INCLUSIVE_UPPER) AndAlso Behavior.HasFlag(RangeBehavior.UpperExclusive)
+                    Case value.StartsWith(SYMBOL_EXCLUSIVE_LOWER) AndAlso Not value.EndsWith(SYMBOL_INCLUSIVE_UPPER) AndAlso Behavior.HasFlag(RangeBehavior.LowerExclusive)
                         [End] = Decimal.Parse(value.Substring(1, value.Length - 2), Globalization.CultureInfo.InvariantCulture)
                         Behavior = RangeBehavior.BothExclusive
 
-                    Case value.StartsWith(SYMBOL_EXCLUSIVE_LOWER) AndAlso Not value.EndsWith(SYMBOL_INCLUSIVE_UPPER) AndAlso Behavior.HasFlag(RangeBehavior.UpperInclusive)
-                        [End] = Decimal.Parse(value.Substring(1, value.Length - 2), Globalization.CultureInfo.InvariantCulture)
-                        Behavior = RangeBehavior.ExclusiveInclusive
-
-                    Case value.StartsWith(SYMBOL_INCLUSIVE_LOWER) AndAlso Not value.EndsWith(SYMBOL_EXCLUSIVE_UPPER) AndAlso Behavior.HasFlag(RangeBehavior.UpperExclusive)
+                    Case value.StartsWith(SYMBOL_EXCLUSIVE_LOWER) AndAlso Not value.EndsWith(SYMBOL_INCLUSIVE_UPPER) AndAlso Behavior.HasFlag(RangeBehavior.LowerInclusive)
                         [End] = Decimal.Parse(value.Substring(1, value.Length - 2), Globalization.CultureInfo.InvariantCulture)
                         Behavior = RangeBehavior.InclusiveExclusive
 
-                    Case value.StartsWith(SYMBOL_INCLUSIVE_LOWER) AndAlso Not value.EndsWith(SYMBOL_EXCLUSIVE_UPPER) AndAlso Behavior.HasFlag(RangeBehavior.UpperInclusive)
+                    Case value.StartsWith(SYMBOL_INCLUSIVE_LOWER) AndAlso Not value.EndsWith(SYMBOL_EXCLUSIVE_UPPER) AndAlso Behavior.HasFlag(RangeBehavior.LowerExclusive)
+                        [End] = Decimal.Parse(value.Substring(1, value.Length - 2), Globalization.CultureInfo.InvariantCulture)
+                        Behavior = RangeBehavior.ExclusiveInclusive
+
+                    Case value.StartsWith(SYMBOL_INCLUSIVE_LOWER) AndAlso Not value.EndsWith(SYMBOL_EXCLUSIVE_UPPER) AndAlso Behavior.HasFlag(RangeBehavior.LowerInclusive)
                         [End] = Decimal.Parse(value.Substring(1, value.Length - 2), Globalization.CultureInfo.InvariantCulture)
                         Behavior = RangeBehavior.BothInclusive
 

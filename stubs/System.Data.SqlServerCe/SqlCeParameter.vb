@@ -117,6 +117,8 @@ Namespace System.Data.SqlServerCe
                 Return Inner.Value
             End Get
             Set(value As Object)
+                ' SQL Server Compact keeps no time zone: a date is stored as the clock time it shows.
+                If TypeOf value Is Date Then value = Date.SpecifyKind(CDate(value), DateTimeKind.Unspecified)
                 Inner.Value = value
             End Set
         End Property

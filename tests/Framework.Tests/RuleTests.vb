@@ -97,6 +97,18 @@ Public Class RuleTests
     End Sub
 
     ''' <summary>
+    ''' A tier's end bound set from its text keeps the start's kind and takes its own from the bracket.
+    ''' </summary>
+    <Fact>
+    Public Sub TierEndText_KeepsTheStartAndTakesItsBracket()
+        Dim tier As AccessorialItem.Tier = AccessorialItem.Tier.Parse("[10,20),5")
+        tier.FormattedEnd = tier.FormattedEnd
+        Assert.Equal("[10,20),5", tier.ToString())
+        tier.FormattedEnd = "[25]"
+        Assert.Equal("[10,25],5", tier.ToString())
+    End Sub
+
+    ''' <summary>
     ''' Day 31 every month falls on the month's last day in shorter months; "last Friday" picks the
     ''' final Friday of each month.
     ''' </summary>

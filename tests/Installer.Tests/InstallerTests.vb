@@ -62,6 +62,17 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
+    Public Sub InstallRemovesTheValueItAddedToAKeyThatWasThereBefore()
+        ClearValue()
+        Registry("SetValue(@""" & KeyPath & """, ""other.dll"", ""kept"")")
+
+        RunInstaller("file=" & WriteInstallerScript())
+
+        Assert.Equal("(none)", GetValue())
+        ClearValue()
+    End Sub
+
+    <Fact>
     Public Sub InstallKeepsAValueThatWasThereBefore()
         Registry(SetValueStatement("before"))
 

@@ -60,9 +60,6 @@ Public NotInheritable Class StubServer
             start.FileName = exe
             start.Arguments = arguments
         End If
-        ' Records that the product serialised (SendData) are read with the product's assemblies
-        ' from this test's output folder.
-        start.EnvironmentVariables("MONO_PATH") = output.FullName
         _process = Process.Start(start)
 
         ' The server writes one line once it listens.
