@@ -369,10 +369,10 @@ Public Class Synchronizer
     Private Shared Sub RemoveArchivedRows(archiveDate As Date, log As Text.StringBuilder)
         Using cn As SQLiteConnection = Connection.GetConnection
             Using cm As New SQLiteCommand(cn)
-                cm.Parameters.AddWithValue("@ArchiveDate", archiveDate)
                 For Each tableName As String In Properties.ArchiveDateTables
                     If GetLocalColumns(cm, tableName).Contains("CreationDate", StringComparer.OrdinalIgnoreCase) Then
                         cm.CommandText = String.Format("DELETE FROM ""{0}"" WHERE CreationDate < @ArchiveDate AND (ClientChanged IS NULL OR ClientChanged = 0)", tableName)
+                        cm.Parameters.AddWithValue("@ArchiveDate", archiveDate)
                         Dim removed As Integer = cm.ExecuteNonQuery()
                         If removed > 0 Then
                             log.AppendLine(String.Format("{0}: {1} rows before the archive date removed", tableName, removed))

@@ -109,6 +109,10 @@ Namespace CompanyServer
                                 String.Join(", ", columns.Select(Function(c) Quote(c))),
                                 String.Join(", ", Enumerable.Range(0, columns.Count + 1).Select(Function(i) "@p" & i))), values.Take(columns.Count + 1).ToArray())
                         End If
+                        ' The time of the change, by which the clients' RestoreItem finds the children archived with a row.
+                        If stored.Columns.Contains("LastModified") Then
+                            Execute(String.Format("UPDATE {0} SET LastModified = @p0 WHERE ID = @p1", name), Date.UtcNow, id)
+                        End If
                     Next
 
                     result.Tables.Add(Table(rows.TableName, String.Format("SELECT * FROM {0} WHERE ID IN (SELECT value FROM json_each(@p0))", name), IdList(ids)))

@@ -7,8 +7,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Job U2: two local data files kept in step through the company server stand-in by SyncManager,
-''' then the rules the sync rests on: a conflicting edit, a sync while offline, safe sync and a
-''' row purged on the server.
+''' then the rules the sync rests on: a conflicting edit, a sync while offline, safe sync, a
+''' row purged on the server, a new archive date and a restore after an archive.
 ''' </summary>
 Public Class SyncTests
     Implements IDisposable
@@ -173,6 +173,41 @@ Public Class SyncTests
         Assert.True(completed.Wait(TimeSpan.FromSeconds(60)))
         Assert.Equal({"Customers"}, purged)
         Assert.Equal("", Company(_first, id))
+    End Sub
+
+    <Fact>
+    Public Sub FirstSyncWithAnArchiveDate_RemovesTheRowsCreatedBeforeIt()
+        Dim order As Guid = Guid.NewGuid
+        Use(_first)
+        Execute("INSERT INTO CompanySettings (ID, Name, Value, Archived, ClientChanged) VALUES (@p0, 'ArchiveDate', '2020-01-01', 0, 1)", Guid.NewGuid)
+        Execute("INSERT INTO Tracking (ID, OrderID, CreationDate, ClientChanged) VALUES (@p0, 'T-1', @p1, 1)", order, #6/1/2019#)
+        Sync(_first)
+        Use(_second)
+        Dim manager As New SyncManager(Nothing, Guid.NewGuid)
+        Dim changed As Integer = 0
+        AddHandler manager.ArchiveDateChanged, Sub(sender, e) changed += 1
+
+        manager.Sync()
+
+        Assert.True(manager.LastSyncSuccessful)
+        Assert.Equal(1, changed)
+        Assert.Null(New Orders().GetTrackingNumber(order))
+    End Sub
+
+    <Fact>
+    Public Sub RestoredCustomer_GetsBackTheSubaccountArchivedWithIt()
+        Dim id As Guid = Guid.NewGuid
+        Use(_first)
+        Customers.CreateCustomer(id)
+        Dim customer As Customer = New Customers().GetCustomer(id, New String() {})
+        customer.SubaccountsDataSet.Tables("CustomerSubaccounts").Rows.Add(Guid.NewGuid, id, "Dispatch")
+        Customers.UpdateCustomer(id, customer, False)
+        Customers.ArchiveCustomer(id)
+        Sync(_first)
+
+        Customers.RestoreItem(id)
+
+        Assert.Single(New Customers().GetCustomer(id, New String() {}).SubaccountsDataSet.Tables("CustomerSubaccounts").Rows)
     End Sub
 
 End Class
