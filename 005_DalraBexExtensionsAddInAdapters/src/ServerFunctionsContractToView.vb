@@ -26,7 +26,7 @@ Public Class ServerFunctionsContractToView
     ''' Get and set only store and return the backing field. Nothing in this adapter calls the
     ''' delegate.
     ''' </summary>
-    Public Property GetCurrentUserPositionDelegate As IServerFunctions.GetCurrentUserPositionCallBack Implements IServerFunctions.GetCurrentUserPositionDelegate
+    Public Property GetCurrentUserPositionDelegate As IServerFunctions.GetCurrentUserPositionCallBack
         Get
             Return _GetCurrentPositionDelegate
         End Get

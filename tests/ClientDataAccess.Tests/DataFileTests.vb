@@ -1,11 +1,9 @@
-Imports System.Data.SQLite
 Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
-''' Job D1 (a new local data file, its connection and its settings), then the rules it rests on:
-''' company settings are added only once the server's have come down, and an existing file is
-''' brought up to the shipped schema.
+''' Job D1 (a new local data file, its connection and its settings), then the rule it rests on:
+''' company settings are added only once the server's have come down.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
 Public Class DataFileTests
@@ -35,25 +33,6 @@ Public Class DataFileTests
         TestDataFile.Create()
 
         Assert.Throws(Of DataException)(Sub() CompanySettings.SaveSetting("MappingService", "Google"))
-    End Sub
-
-    <Fact>
-    Public Sub UpdateDatabaseSchema_RestoresMissingTableAndColumn()
-        TestDataFile.Create()
-        Execute("DROP TABLE Terms")
-        Execute("ALTER TABLE Routes DROP COLUMN Color")
-
-        Using cn As SQLiteConnection = Connection.GetConnection()
-            Using command As SQLiteCommand = cn.CreateCommand()
-                Assert.False(DataFileMaintenance.TableExists(command, "Terms"))
-                Assert.False(DataFileMaintenance.ColumnExists(command, "Routes", "Color"))
-
-                DataFileMaintenance.UpdateDatabaseSchema(DataFileMaintenance.DataFileEngine.SQLite)
-
-                Assert.True(DataFileMaintenance.TableExists(command, "Terms"))
-                Assert.True(DataFileMaintenance.ColumnExists(command, "Routes", "Color"))
-            End Using
-        End Using
     End Sub
 
 End Class

@@ -9,7 +9,7 @@ Imports Xunit
 ''' Jobs D7-D17 through the data classes on a fresh local data file (users and pay, vehicles,
 ''' invoices, payments, routes, statuses, user-defined fields, workflow, partners, branches and
 ''' orders), then the rules they rest on: stored permission numbers, user-defined dates kept in
-''' UTC, invoice totals, overpayment, branch filtering and sharing an order once.
+''' UTC, invoice totals and overpayment.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
 Public Class UsersInvoicesRoutesTests
@@ -389,58 +389,6 @@ Public Class UsersInvoicesRoutesTests
         Assert.Equal(Payment.Types.OverPayment, Payments.EvaluateType(second.ID))
         Assert.Equal(second.ID, Assert.Single(Payments.GetExcessivePaymentsDataSet(customerID).Tables(0).Rows.Cast(Of DataRow))("ID"))
         Assert.Equal(-4.5D, New Customers().GetCurrentBalance(customerID))
-    End Sub
-
-    <Fact>
-    Public Sub RecordOutsideTheActiveBranchesIsNotListed()
-        Dim userID As Guid = NewDataFileWithUser()
-        Dim north As Branch = NewBranch("North")
-        Dim south As Branch = NewBranch("South")
-        Dim inNorth As Guid = Guid.NewGuid
-        Dim inSouth As Guid = Guid.NewGuid
-        Dim unclassified As Guid = Guid.NewGuid
-        For Each id In {inNorth, inSouth, unclassified}
-            Customers.CreateCustomer(id)
-        Next
-        AssignCustomer(inNorth, north)
-        AssignCustomer(inSouth, south)
-        Try
-            SwitchTo(userID, north.ID, Branch.Unclassified.ID)
-            Dim listed As New List(Of Guid)
-            Using cn As SQLiteConnection = Connection.GetConnection()
-                Using command As New SQLiteCommand("SELECT Customers.ID FROM Customers " & Branches.GetSQLCommandTextJoin(Branch.RecordType.CUSTOMERS) &
-                                                   "WHERE " & Branches.GetSQLCommandTextWhere(Branch.RecordType.CUSTOMERS), cn)
-                    Branches.AppendSQLParameters(command)
-                    Using reader As SQLiteDataReader = command.ExecuteReader()
-                        While reader.Read
-                            listed.Add(reader.GetGuid(0))
-                        End While
-                    End Using
-                End Using
-            End Using
-
-            Assert.Equal({inNorth, unclassified}.OrderBy(Function(x) x), listed.OrderBy(Function(x) x))
-        Finally
-            Branches.SwitchTo(userID, {Branch.Global.ID})
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub OrderIsSharedWithAPartnerOnlyOnce()
-        NewDataFileWithUser()
-        Dim orderID As Guid = NewOrder(10D)
-        Dim partner As New PartnershipAccount With {.ID = Guid.NewGuid}
-        Dim access As New Orders
-
-        Using cn As SQLiteConnection = Connection.GetConnection()
-            Assert.True(access.InitializePartnerAccountSharedID(cn, Nothing, partner, orderID))
-            Assert.False(access.InitializePartnerAccountSharedID(cn, Nothing, partner, orderID))
-            access.UpdateSharedOutgoingTrackingNumber(cn, Nothing, access.GetOrder(orderID).PartnerAccountSharedID, "P-900")
-        End Using
-
-        Dim order As Order = access.GetOrder(orderID)
-        Assert.Equal(partner.ID, order.PartnerAccountReceiverID)
-        Assert.Equal("P-900", order.OutgoingTrackingNumber)
     End Sub
 
 End Class

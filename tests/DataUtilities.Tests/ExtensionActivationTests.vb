@@ -1,25 +1,16 @@
+Imports System.Data.SQLite
 Imports DalraBex.DataUtilities
 Imports Xunit
 
 ''' <summary>
 ''' U10 extension activation: a licence check that goes to the extension directory (the company
 ''' server stand-in, which never grants an activation) and falls back to the local cache when the
-''' directory cannot be reached.
+''' directory cannot be reached; and the install log, which goes to the same directory.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
 Public Class ExtensionActivationTests
 
-    ''' <summary>
-    ''' The directory proxy reads its address from the application setting of the library's
-    ''' My.Settings; a test points that setting at its own server.
-    ''' </summary>
-    Private Shared WriteOnly Property ExtensionDirectoryUrl As String
-        Set(value As String)
-            Dim settingsType As Type = GetType(ExtensionPermissions).Assembly.GetType("My.MySettings")
-            Dim settings = DirectCast(settingsType.GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
-            settings("DalraBex_DataUtilities_DalraBexExtensionDirectory_Extensions") = value & "DalraBexExtensionDirectory/Extensions.asmx"
-        End Set
-    End Property
+    Private Const DirectorySetting As String = "DalraBex_DataUtilities_DalraBexExtensionDirectory_Extensions"
 
     <Fact>
     Public Sub U10_ActivationIsRefusedAndTheRefusalIsCached()
@@ -30,7 +21,7 @@ Public Class ExtensionActivationTests
         DalraBexMS.CompanyAdminService.ClientID = Guid.NewGuid.ToString
 
         Using server As New StubServer()
-            ExtensionDirectoryUrl = server.Url
+            server.Serve(DirectorySetting, "DalraBexExtensionDirectory/Extensions.asmx")
 
             Assert.False(ExtensionPermissions.ActivateExtension(productCode, cacheConsulted))
             Assert.False(cacheConsulted)
@@ -40,6 +31,27 @@ Public Class ExtensionActivationTests
         Assert.False(ExtensionPermissions.ActivateExtension(productCode, cacheConsulted))
         Assert.True(cacheConsulted)
         Assert.Empty(ExtensionPermissions.GetActivatedExtensions(New List(Of Guid) From {productCode}))
+    End Sub
+
+    <Fact>
+    Public Sub U10_InstallIsLoggedWithTheDirectory()
+        Dim productCode As Guid = Guid.NewGuid
+        Using server As New StubServer()
+            server.Serve(DirectorySetting, "DalraBexExtensionDirectory/Extensions.asmx")
+
+            Call New ExtensionInstallLog().LogInstallAsync("ACME", "ann", productCode, "Route Planner", "1.2", "Dratelor", Guid.NewGuid, Guid.NewGuid, "DESK-1")
+
+            Dim logged As Object = Nothing
+            Using store As New SQLiteConnection("Data Source=" & server.StoreFile)
+                store.Open()
+                For attempt As Integer = 1 To 100
+                    logged = New SQLiteCommand("SELECT ExtensionName || ' ' || ExtensionVersion FROM ExtensionInstallLog WHERE ExtensionProductCode = '" & productCode.ToString() & "'", store).ExecuteScalar()
+                    If logged IsNot Nothing Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+            End Using
+            Assert.Equal("Route Planner 1.2", logged)
+        End Using
     End Sub
 
 End Class

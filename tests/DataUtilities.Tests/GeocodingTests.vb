@@ -6,7 +6,8 @@ Imports Xunit
 
 ''' <summary>
 ''' U5 geocoding and routing. Addresses are geocoded by the Google Maps stand-in, which answers
-''' from a gazetteer file that the test writes and names in GOOGLE_MAPS_GAZETTEER.
+''' from a gazetteer file that the test writes and names in GOOGLE_MAPS_GAZETTEER, or by the
+''' company server stand-in, which answers from its own gazetteer table.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
 Public Class GeocodingTests
@@ -45,6 +46,23 @@ Public Class GeocodingTests
         Dim stops As New List(Of String) From {"38.8951,-77.0364", "40.7128,-74.006", "39.2904,-76.6122", "39.9526,-75.1652"}
         Assert.Equal(New String() {"38.8951,-77.0364", "39.2904,-76.6122", "39.9526,-75.1652", "40.7128,-74.006"},
                      New Geocoding().GetOptimizedRoute(stops, Geocoding.DistanceUnit.MILES).ToArray())
+    End Sub
+
+    ' MappingService "2" selects the company's own geocoding service, which the library's setting names.
+    <Fact>
+    Public Sub U5_CompanyServiceGeocodesWhenTheSettingSelectsIt()
+        LocalDataFile.Create()
+        Execute("INSERT INTO CompanySettings (ID, Name, Value, Archived) VALUES (@p0, 'MappingService', '2', 0)", Guid.NewGuid)
+        Dim location As Destination = NewLocation("1600 Pennsylvania Ave NW")
+
+        Using server As New StubServer("INSERT INTO Gazetteer VALUES ('1600 Pennsylvania Ave NW, Washington, DC, 20500, USA', NULL, 38.8977, -77.0365);")
+            server.Serve("DalraBex_DataUtilities_OTCDService_Service", "OTCDService/Service.asmx")
+
+            Dim result = New Geocoding().GetLatLong(location.ID, Guid.Empty, False)
+
+            Assert.Equal(Geocoding.ValidateLocationForGeocodeResult.ResultService.BING, result.Item2.Service)
+            Assert.Equal("38.8977,-77.0365", New Locations().GetItem(location.ID).LatLong)
+        End Using
     End Sub
 
     <Fact>

@@ -1,23 +1,33 @@
 Imports DalraBex.DataUtilities
+Imports DalraBex.DataUtilities.PaymentProcessor
+Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
 ''' U1 host start and U11 purchased-feature check.
 ''' </summary>
+<Collection(TestDataFile.CollectionName)>
 Public Class HostAndFeatureTests
 
     Private Class TestHost
         Implements Host.IDataUtilities
     End Class
 
+    ' U1: the host starts the library and hands it the session's local data file; the library's
+    ' own settings (here a payment gateway's login, kept encrypted) then go to that file.
     <Fact>
-    Public Sub U1_InitializeKeepsTheHost()
+    Public Sub U1_StartedLibraryKeepsItsSettingsInTheDataFileItWasGiven()
+        LocalDataFile.Create()
         Dim host As Host.IDataUtilities = New TestHost
-        Dim library As Client.IDataUtilities = New HostInterface
+        Call New HostInterface().Initialize(host)
+        Properties.LocalDataConnectionString = Connection.ConnectionString
 
-        library.Initialize(host)
+        Dim gateway As New Gateway(Gateway.Types.AuthorizeNet, Environments.Server)
+        PaymentProcessorUtilities.SaveFieldValue(gateway, Gateway.Fields.MerchantLogin, "merchant-7")
 
-        Assert.Same(host, Properties.HostApplication)
+        Assert.Equal("merchant-7", gateway.GetFieldValue(Gateway.Fields.MerchantLogin))
+        Assert.NotEqual("merchant-7", CompanySettings.LoadSetting("AuthorizeNetMerchantLogin"))
+        Assert.NotEmpty(CompanySettings.LoadSetting("AuthorizeNetMerchantLogin"))
     End Sub
 
     <Fact>

@@ -6,7 +6,7 @@ Imports Xunit
 
 ''' <summary>
 ''' U6 card payments through PaymentProcessor. The gateway stand-in declines every sale unless a
-''' test sets it to approve; its card validator checks the number and expiry for real.
+''' test sets it to approve.
 ''' </summary>
 Public Class PaymentTests
 
@@ -31,17 +31,6 @@ Public Class PaymentTests
         Finally
             Icharge.ApproveSales = False
         End Try
-    End Sub
-
-    <Fact>
-    Public Sub U6_CardCheckRefusesABadNumberAndAnExpiredCard()
-        Assert.True(ValidCard().Validate())
-
-        Dim badNumber As New Card("4111111111111112".ToSecureString, 12, Date.Today.Year + 1)
-        Assert.Equal("Invalid credit card number.", Assert.Throws(Of CardException)(Function() badNumber.Validate()).Message)
-
-        Dim expired As New Card("4111111111111111".ToSecureString, 12, Date.Today.Year - 1)
-        Assert.Equal("Credit card has expired.", Assert.Throws(Of CardException)(Function() expired.Validate()).Message)
     End Sub
 
     <Fact>

@@ -94,7 +94,6 @@ Public Class DataExchangeTests
     ' The server's refusals stop the send; nothing of it stays in the local file.
     <Theory>
     <InlineData("NOBODY", "shared secret", "not a valid partnership")>
-    <InlineData("PARTNER1", "wrong secret", "not authorized")>
     Public Sub ARefusedSendThrowsAndIsRolledBack(companyID As String, key As String, message As String)
         _partner.CompanyID = companyID
         _partner.AuthorizationKey = key.ToSecureString

@@ -70,6 +70,16 @@ Public NotInheritable Class StubServer
         End If
     End Sub
 
+    ''' <summary>
+    ''' Points one web-service setting of the data utilities (their My.Settings, which a client
+    ''' built without an address reads) at servicePath on this server.
+    ''' </summary>
+    Public Sub Serve(settingName As String, servicePath As String)
+        Dim settingsType As Type = Type.GetType("My.MySettings, DalraBex.DataUtilities", True)
+        Dim settings = DirectCast(settingsType.GetProperty("Default").GetValue(Nothing), System.Configuration.ApplicationSettingsBase)
+        settings(settingName) = Url & servicePath
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not _process.HasExited Then _process.Kill()
         _process.WaitForExit()
