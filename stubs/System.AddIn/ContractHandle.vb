@@ -24,10 +24,9 @@ Namespace System.AddIn.Pipeline
             If Environment.HasShutdownStarted OrElse AppDomain.CurrentDomain.IsFinalizingForUnload() Then Return
             Try
                 _contract?.RevokeLifetimeToken(_token)
-            Catch ex As AppDomainUnloadedException
-                ' The contract's domain is gone, and its token with it.
-            Catch ex As Runtime.Remoting.RemotingException
-                ' Likewise for a contract already disconnected.
+            Catch
+                ' A finalizer must not throw: the contract's domain may be gone or the contract
+                ' disconnected, and a cross-domain call may fail in other ways under Mono.
             End Try
         End Sub
 
