@@ -1,4 +1,5 @@
 Imports DalraBex.DataUtilities
+Imports DalraBex.Extensions
 Imports Xunit
 
 ''' <summary>
@@ -100,6 +101,40 @@ Public Class PipelineTests
             Assert.Equal(New Byte() {1, 2}, functions.GetOrderSignatures(order).Single())
             Assert.NotNull(ext.ClientFunctions)
         End Using
+    End Sub
+
+    ' The extension and its add-in adapter (005) run in an AppDomain of their own, as the pipeline
+    ' isolates an extension; the position it reads through the server functions crosses back.
+    <Fact>
+    Public Sub AnIsolatedExtensionReadsAPositionThroughTheServerFunctions()
+        Using server As New StubServer($"INSERT INTO UserPositions VALUES ('{Id}', 51.5, -0.12, '2024-03-05 09:30:00');")
+            Properties.WS = New DalraBexMS.CompanyAdminService(server.Url)
+            Dim domain = AppDomain.CreateDomain("Extension", Nothing, AppDomain.CurrentDomain.SetupInformation)
+            Try
+                domain.DoCallBack(AddressOf StartIsolated)
+                Dim host As New HostAdapters.TrackingViewToContract(domain.GetData("contract"))
+                host.ServerFunctions = New HostServerFunctions()
+                domain.SetData("user", Id)
+                domain.DoCallBack(AddressOf ReadPositionIsolated)
+
+                Dim position = domain.GetData("position")
+                Assert.Equal((51.5D, -0.12D), (CDec(position.Latitude), CDec(position.Longitude)))
+            Finally
+                AppDomain.Unload(domain)
+            End Try
+        End Using
+    End Sub
+
+    ' Set and read inside the extension's domain, which has its own copy of this field.
+    Private Shared _isolated As TrackingExtension
+
+    Private Shared Sub StartIsolated()
+        _isolated = New TrackingExtension()
+        AppDomain.CurrentDomain.SetData("contract", New AddInAdapters.TrackingViewToContract(_isolated))
+    End Sub
+
+    Private Shared Sub ReadPositionIsolated()
+        AppDomain.CurrentDomain.SetData("position", _isolated.ServerFunctions.GetCurrentUserPosition(AppDomain.CurrentDomain.GetData("user")))
     End Sub
 
 End Class

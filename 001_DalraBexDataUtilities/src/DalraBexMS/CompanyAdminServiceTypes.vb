@@ -52,7 +52,8 @@ Namespace DalraBex.DataUtilities.DalraBexMS
     ''' <summary>
     ''' A user's (driver's) position at a point in time, as UpdateUserPosition stores it.
     ''' </summary>
-    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/Delivery_System/CompanyAdminService")>  _
+    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/Delivery_System/CompanyAdminService"),  _
+     System.SerializableAttribute()>  _
     Public Class Position
         
         Public Property UserID() As System.Guid
@@ -68,7 +69,8 @@ Namespace DalraBex.DataUtilities.DalraBexMS
     ''' A user's (driver's) availability, read by GetUserAvailability and written by
     ''' UpdateUserAvailability.
     ''' </summary>
-    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/Delivery_System/CompanyAdminService")>  _
+    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/Delivery_System/CompanyAdminService"),  _
+     System.SerializableAttribute()>  _
     Public Class Availability
         
         Public Property ID() As System.Guid
