@@ -4,7 +4,8 @@ Imports DalraBex.Extensions.HostViews
 Imports DalraBex.Extensions.Contracts
 
 ''' <summary>
-''' Presents an add-in's IClientFunctionsContract to the host as IClientFunctions.
+''' Presents an add-in's IClientFunctionsContract to the host as IClientFunctions. Each call
+''' forwards to the contract.
 ''' </summary>
 <HostAdapter()>
 Public Class ClientFunctionsContractToView
@@ -20,6 +21,18 @@ Public Class ClientFunctionsContractToView
     Private _contract As IClientFunctionsContract
 
     Private _handle As ContractHandle
+
+    Public Function ShowDialog(form As Object) As Object Implements IClientFunctions.ShowDialog
+        Return _contract.ShowDialog(form)
+    End Function
+
+    Public Sub ShowForm(form As Object) Implements IClientFunctions.ShowForm
+        _contract.ShowForm(form)
+    End Sub
+
+    Public Sub RefreshAndSynchronize() Implements IClientFunctions.RefreshAndSynchronize
+        _contract.RefreshAndSynchronize()
+    End Sub
 
     ''' <summary>
     ''' ClientFunctionsHostAdapter.ViewToContractAdapter uses this to return the original contract

@@ -4,8 +4,8 @@ Imports DalraBex.Extensions.HostViews
 Imports DalraBex.Extensions.Contracts
 
 ''' <summary>
-''' Exposes the host's IClientFunctions to add-ins as IClientFunctionsContract. ContractBase
-''' supplies the lifetime handling.
+''' Exposes the host's IClientFunctions to add-ins as IClientFunctionsContract. Each call forwards
+''' to the wrapped view; ContractBase supplies the lifetime handling.
 ''' </summary>
 <HostAdapter()>
 Public Class ClientFunctionsViewToContract
@@ -17,6 +17,18 @@ Public Class ClientFunctionsViewToContract
     End Sub
 
     Private _view As IClientFunctions
+
+    Public Function ShowDialog(form As Object) As Object Implements IClientFunctionsContract.ShowDialog
+        Return _view.ShowDialog(form)
+    End Function
+
+    Public Sub ShowForm(form As Object) Implements IClientFunctionsContract.ShowForm
+        _view.ShowForm(form)
+    End Sub
+
+    Public Sub RefreshAndSynchronize() Implements IClientFunctionsContract.RefreshAndSynchronize
+        _view.RefreshAndSynchronize()
+    End Sub
 
     ''' <summary>
     ''' ClientFunctionsHostAdapter.ContractToViewAdapter uses this to unwrap an in-domain round

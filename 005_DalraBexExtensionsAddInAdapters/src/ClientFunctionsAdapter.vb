@@ -1,7 +1,7 @@
 Imports System.AddIn.Pipeline
 
 ''' <summary>
-''' Wraps the host's client functions contract so an extension holds it through the SDK
+''' Wraps the host's client functions contract so an extension can call it through the SDK
 ''' interface.
 ''' </summary>
 <AddInAdapter()> _
@@ -18,6 +18,18 @@ Public Class ClientFunctionsContractToView
     Public Sub New(ByVal contract As Contracts.IClientFunctionsContract)
         _contract = contract
         _handle = New System.AddIn.Pipeline.ContractHandle(contract)
+    End Sub
+
+    Public Function ShowDialog(form As Object) As Object Implements SDK.IClientFunctions.ShowDialog
+        Return _contract.ShowDialog(form)
+    End Function
+
+    Public Sub ShowForm(form As Object) Implements SDK.IClientFunctions.ShowForm
+        _contract.ShowForm(form)
+    End Sub
+
+    Public Sub RefreshAndSynchronize() Implements SDK.IClientFunctions.RefreshAndSynchronize
+        _contract.RefreshAndSynchronize()
     End Sub
 
     ''' <summary>
@@ -79,6 +91,18 @@ Public Class ClientFunctionsViewToContract
 
     Public Sub New(ByVal view As SDK.IClientFunctions)
         _view = view
+    End Sub
+
+    Public Function ShowDialog(form As Object) As Object Implements Contracts.IClientFunctionsContract.ShowDialog
+        Return _view.ShowDialog(form)
+    End Function
+
+    Public Sub ShowForm(form As Object) Implements Contracts.IClientFunctionsContract.ShowForm
+        _view.ShowForm(form)
+    End Sub
+
+    Public Sub RefreshAndSynchronize() Implements Contracts.IClientFunctionsContract.RefreshAndSynchronize
+        _view.RefreshAndSynchronize()
     End Sub
 
     ''' <summary>

@@ -1,6 +1,10 @@
 ''' <summary>
-''' The client functions an extension receives from the host. The adapters only pass them
-''' through, so the view carries no members of its own.
+''' The client functions an extension receives from the host: showing the extension's form over
+''' the host's main window, and refreshing the host's lists and synchronising.
 ''' </summary>
 Public Interface IClientFunctions
+
+    Function ShowDialog(form As Object) As Object
+    Sub ShowForm(form As Object)
+    Sub RefreshAndSynchronize()
 End Interface

@@ -154,8 +154,33 @@ Public Class HostServerFunctions
 End Class
 
 ''' <summary>
-''' The host's client functions, handed through as they are.
+''' The host's main window, as 001's ExtensionClientFunctions calls it late-bound.
+''' </summary>
+Public Class MainWindow
+    Inherits Windows.Forms.Form
+    Public Syncs As Integer
+
+    Public Sub StartSync()
+        Syncs += 1
+    End Sub
+End Class
+
+''' <summary>
+''' The host's client functions as a calling program hands them in: each call goes to 001's
+''' ExtensionClientFunctions.
 ''' </summary>
 Public Class HostClientFunctions
     Implements HostViews.IClientFunctions
+
+    Public Function ShowDialog(form As Object) As Object Implements HostViews.IClientFunctions.ShowDialog
+        Return ExtensionClientFunctions.ShowDialog(form)
+    End Function
+
+    Public Sub ShowForm(form As Object) Implements HostViews.IClientFunctions.ShowForm
+        ExtensionClientFunctions.ShowForm(form)
+    End Sub
+
+    Public Sub RefreshAndSynchronize() Implements HostViews.IClientFunctions.RefreshAndSynchronize
+        ExtensionClientFunctions.RefreshAndSynchronize()
+    End Sub
 End Class

@@ -103,6 +103,25 @@ Public Class PipelineTests
         End Using
     End Sub
 
+    ' E3: the client functions the host hands in forward to 001's ExtensionClientFunctions, which
+    ' shows the extension's form over the host's main window and has the main window synchronise.
+    <Fact>
+    Public Sub ClientFunctionsHandedInByTheHostReachTheMainWindow()
+        Dim ext As New IndependentExtension()
+        Independent(ext).ClientFunctions = New HostClientFunctions()
+        Using main As New MainWindow(), form As New Windows.Forms.Form()
+            main.Show()
+            ExtensionClientFunctions.MainForm = main
+
+            ext.ClientFunctions.ShowForm(form)
+            ext.ClientFunctions.RefreshAndSynchronize()
+            Windows.Forms.Application.DoEvents()
+
+            Assert.Same(main, form.Owner)
+            Assert.Equal(1, main.Syncs)
+        End Using
+    End Sub
+
     ' The extension and its add-in adapter (005) run in an AppDomain of their own, as the pipeline
     ' isolates an extension; the position it reads through the server functions crosses back.
     <Fact>
