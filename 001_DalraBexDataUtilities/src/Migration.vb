@@ -354,6 +354,8 @@ Public Module Migration
       s_writeProgress = 0
       s_eventHandle = New AutoResetEvent(False)
       s_migrationStopwatch = Stopwatch.StartNew
+      ' The reader reads the target schema through s_writeEngine and may start before the writer.
+      s_writeEngine = newEngine
       ' This discards rows left over from a previous run that did not finish.
       Do While Not DataQueue.IsEmpty
         Dim dummy As Object() = Nothing
