@@ -184,13 +184,8 @@ Public NotInheritable Class Geocoding
         '
         ' Already have valid coordinates, or they failed validation, so return the existing data.
         '
-        If IsCoordinatesValid(location.LatLong) OrElse location.LatLong.IsNotNullOrEmpty And forceUpdateFromService = False _
+        If (IsCoordinatesValid(location.LatLong) OrElse location.LatLong.IsNotNullOrEmpty) And forceUpdateFromService = False _
         Then
-            ' The condition above reads as Valid OrElse (NonEmpty And Not forced), because And
-            ' binds tighter than OrElse. Coordinates that parse and are in range are returned even
-            ' when forceUpdateFromService is True. Forcing only re-geocodes a stored value that is
-            ' non-empty but fails IsCoordinatesValid. Either way IsValid is True and no service is
-            ' called.
             Return System.Tuple.Create(location.LatLong, New ValidateLocationForGeocodeResult(True, ValidateLocationForGeocodeResult.ResultMessage.OK, ValidateLocationForGeocodeResult.ResultService.NONE))
         End If
 

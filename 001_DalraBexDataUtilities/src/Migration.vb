@@ -504,6 +504,7 @@ Public Module Migration
         ' The old report file is retired only when the copy ran, which requires the source file to
         ' exist.
         DataFileMaintenance.DeprecateFile(LocalReportStorage.GetDataFilePath(oldEngine, type))
+        Return True
       End If ' MigrateReportDataFile
     End If
 
@@ -1277,6 +1278,8 @@ Public Module Migration
     Finally
       s_readWorker.Dispose()
       s_readHandle.Dispose()
+      s_readWorker = Nothing
+      s_readHandle = Nothing
 
     End Try
   End Sub ' OnReadCompleted
@@ -1330,6 +1333,8 @@ Public Module Migration
       s_migrationStopwatch?.Stop()
       s_writeWorker?.Dispose()
       s_writeHandle?.Dispose()
+      s_writeWorker = Nothing
+      s_writeHandle = Nothing
 
       ' The queue is dropped here, and the DataQueue property recreates it on next use.
       s_dataQueue = Nothing

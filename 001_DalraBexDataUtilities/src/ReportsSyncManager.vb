@@ -374,6 +374,8 @@ Public Class ReportsSyncManager
             Return "datetime"
         ElseIf sDotNetType = "System.Decimal" Then
             Return "decimal(18,2)"
+        ElseIf sDotNetType = "System.Double" Then
+            Return "float"
         ElseIf sDotNetType = "System.Byte[]" Then
             Return "image"
         ElseIf sDotNetType = "System.Boolean" Then
@@ -404,6 +406,8 @@ Public Class ReportsSyncManager
             Return OleDbType.Date
         ElseIf sDotNetType = "System.Decimal" Then
             Return OleDbType.Decimal
+        ElseIf sDotNetType = "System.Double" Then
+            Return OleDbType.Double
         ElseIf sDotNetType = "System.Byte[]" Then
             Return OleDbType.VarBinary
         ElseIf sDotNetType = "System.Boolean" Then

@@ -66,6 +66,20 @@ Public Class GeocodingTests
     End Sub
 
     <Fact>
+    Public Sub U5_ForcedGeocodeOfAChangedAddressAsksTheGeocoder()
+        LocalDataFile.Create()
+        UseGazetteer("1600 Pennsylvania Ave NW, Washington, DC, 20500, USA" & vbTab & "38.8977" & vbTab & "-77.0365")
+        Dim location As Destination = NewLocation("1600 Pennsylvania Ave NW")
+        location.LatLong = "39.2904,-76.6122" ' the coordinates of the address before it changed
+        Call New Locations().UpdateItem(location)
+
+        Dim result = New Geocoding().GetLatLong(location.ID, Guid.Empty, True)
+
+        Assert.Equal(Geocoding.ValidateLocationForGeocodeResult.ResultService.GOOGLE, result.Item2.Service)
+        Assert.Equal("38.8977,-77.0365", New Locations().GetItem(location.ID).LatLong)
+    End Sub
+
+    <Fact>
     Public Sub U5_UnknownAddressFailsAndIsNotTriedAgain()
         LocalDataFile.Create()
         UseGazetteer("1600 Pennsylvania Ave NW, Washington, DC, 20500, USA" & vbTab & "38.8977" & vbTab & "-77.0365")

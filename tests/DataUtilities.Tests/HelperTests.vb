@@ -43,6 +43,15 @@ Public Class HelperTests
     End Sub
 
     <Fact>
+    Public Sub U12_ThisQuarterRunsFromItsFirstDayToItsLastMoment()
+        Dim startDate, endDate As Date
+        DateTimeRanges.DateRangeFromSelection(DateTimeRanges.DateRangeSelection.ThisQuarter, startDate, endDate)
+        Dim firstOfThisQuarter As New Date(Now.Year, Now.Month - (Now.Month - 1) Mod 3, 1)
+        Assert.Equal(firstOfThisQuarter, startDate)
+        Assert.Equal(firstOfThisQuarter.AddMonths(3).AddTicks(-1), endDate)
+    End Sub
+
+    <Fact>
     Public Sub U12_CSharpHelpersWork()
         Dim ds As New DataSet
         ds.Tables.Add("Orders").Columns.Add("Created", GetType(Date))

@@ -1,5 +1,6 @@
 Imports System.Data.SqlServerCe
 Imports System.IO
+Imports DalraBex.DataUtilities
 Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 Imports DataMigration = DalraBex.DataUtilities.Migration
@@ -37,6 +38,46 @@ Public Class MigrationTests
         Assert.False(File.Exists(DataFileMaintenance.GetLocalPath(Engine.SQLCE)))
         Assert.False(DataMigration.IsMigrationRequired)
     End Function
+
+    ' A second company's old file, opened in the same session, migrates as the first did.
+    <Fact>
+    Public Async Function TwoOldCompanyDataFilesMigrateOneAfterTheOther() As Task
+        For Each company As String In {"Acme Freight", "Bolt Couriers"}
+            OldDataFiles.Create()
+            Dim id As Guid = Guid.NewGuid
+            OldDataFiles.AddTable(ConnectionPool.ConnectionString, "Customers", {"ID", id, "Company", company, "Name", "Ann Lee", "Archived", False})
+
+            Dim migrating As Task(Of Integer) = DataMigration.MigrateDataFileAsync(Engine.SQLCE, Engine.SQLite)
+            Assert.Same(migrating, Await Task.WhenAny(migrating, Task.Delay(TimeSpan.FromMinutes(2))))
+
+            Assert.Equal(CInt(DataMigration.State.Completed), migrating.Result)
+            Assert.Equal(company, Customers.GetCompany(id))
+        Next
+    End Function
+
+    <Fact>
+    Public Sub OldReportFilesMigrateAndReportSuccess()
+        OldDataFiles.Create()
+        Dim oldPaths As String() = {Path.Combine(ReportsDataFileMaintenance.LocalReportsPath(), "ReportTemplateModifications.sdf"),
+                                    Path.Combine(ReportsDataFileMaintenance.LocalReportsPath(), "Reports.sdf")}
+        For Each oldPath As String In oldPaths
+            Using cn As New SqlCeConnection("Data Source=" & oldPath), command As New SqlCeCommand("CREATE TABLE Reports (ID UNIQUEIDENTIFIER NOT NULL PRIMARY KEY, Name NVARCHAR(100), Contents IMAGE, Created DATETIME, Version INT, ReportType INT, LastModifiedBy UNIQUEIDENTIFIER)", cn)
+                cn.Open()
+                command.ExecuteNonQuery()
+                command.CommandText = "INSERT INTO Reports (ID, Name, Contents) VALUES (@ID, @Name, @Contents)"
+                command.Parameters.AddWithValue("@ID", Guid.NewGuid)
+                command.Parameters.AddWithValue("@Name", Path.GetFileNameWithoutExtension(oldPath))
+                command.Parameters.AddWithValue("@Contents", New Byte() {1})
+                command.ExecuteNonQuery()
+            End Using
+        Next
+
+        Assert.True(DataMigration.MigrateReportDataFiles(Engine.SQLCE, Engine.SQLite))
+
+        Assert.Equal("ReportTemplateModifications", LocalReportStorage.GetReports(LocalReportStorage.DBConnections.TemplateModifications).Values.Single())
+        Assert.Equal("Reports", LocalReportStorage.GetReports(LocalReportStorage.DBConnections.CustomReports).Values.Single())
+        Assert.False(oldPaths.Any(AddressOf File.Exists))
+    End Sub
 
     <Fact>
     Public Sub LoginMigrationIsRequiredUntilItsDateIsRecorded()

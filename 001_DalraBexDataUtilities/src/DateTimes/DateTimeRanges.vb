@@ -62,6 +62,20 @@ Namespace DalraBex.DataUtilities.DateTimes
       startDate = endDate.Date.AddDays(1).AddMonths(-3)
     End Sub
 
+    Public Sub ThisQuarter(ByRef startDate As Date, ByRef endDate As Date)
+      Select Case (Now.Month - 1) \ 3 + 1
+        Case 1
+          startDate = New Date(Now.Year, 1, 1)
+        Case 2
+          startDate = New Date(Now.Year, 4, 1)
+        Case 3
+          startDate = New Date(Now.Year, 7, 1)
+        Case 4
+          startDate = New Date(Now.Year, 10, 1)
+      End Select
+      endDate = startDate.AddMonths(3).AddTicks(-1)
+    End Sub
+
     Public Sub LastQuarter(ByRef startDate As Date, ByRef endDate As Date)
       Select Case (Now.Month - 1) \ 3 + 1
         Case 1
@@ -103,6 +117,7 @@ Namespace DalraBex.DataUtilities.DateTimes
         Case DateRangeSelection.Last3Months
           Last3Months(startDate, endDate)
         Case DateRangeSelection.ThisQuarter
+          ThisQuarter(startDate, endDate)
         Case DateRangeSelection.LastQuarter
           LastQuarter(startDate, endDate)
         Case DateRangeSelection.ThisYear
