@@ -3,23 +3,6 @@ Imports System.Web.Services.Protocols
 
 Namespace DalraBex.DataUtilities.CompilerExtensions
 
-Public Module DataSetExtension
-
-	''' <summary>
-	''' Sets the DateTimeMode of every DateTime column in every table of the set. DataColumn
-	''' allows this change only while its table is empty (or between Local and Unspecified).
-	''' </summary>
-	<Extension()>
-	Public Sub SetDateTimeMode(ds As DataSet, dtMode As DataSetDateTime)
-		For Each tbl As DataTable In ds.Tables
-			For Each col As DataColumn In tbl.Columns
-				If col.DataType Is GetType(Date) Then col.DateTimeMode = dtMode
-			Next
-		Next
-	End Sub
-
-End Module
-
 Public Module SoapExceptionExtension
 
 	''' <summary>

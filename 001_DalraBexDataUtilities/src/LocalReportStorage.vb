@@ -543,7 +543,7 @@ Public Module LocalReportStorage
 				dataAdapter.FillSchema(ds, SchemaType.Source, "Reports")
 				' DataColumn only allows a DateTimeMode change like this while the table is still
 				' empty, so it must come before the rows are added.
-				ds.SetDateTimeMode(DataSetDateTime.Utc)
+				DataSetDateTimeMode.SetDateTimeMode(ds, DataSetDateTime.Utc)
 			End Using
 
 			Using reader As SQLite.SQLiteDataReader = cmd.ExecuteReader()

@@ -230,7 +230,7 @@ Public Class Synchronizer
 
             Using clientData As New DataSet
                 clientData.Tables.Add(packet)
-                clientData.SetDateTimeMode(DataSetDateTime.Unspecified)
+                DataSetDateTimeMode.SetDateTimeMode(clientData, DataSetDateTime.Unspecified)
 
                 Using result As DataSet = service.UpdateTableData(clientData, False)
                     ApplyServerRows(result.Tables(tableName), True)
