@@ -3,7 +3,6 @@ Imports System.Data.SQLite
 Imports System.Net
 Imports System.Windows.Forms
 Imports DalraBex.Framework.ClientDataAccess
-Imports DalraBex.DataUtilities.CompilerExtensions
 
 Namespace DalraBex.DataUtilities
 
