@@ -83,7 +83,7 @@ namespace DalraBex.DataUtilities {
                         // DisableGeocodingAccuracy is re-read on every call, and
                         // FirstValidGoogleGeocodingResult depends on it. If parsing fails,
                         // TryParse leaves it false.
-                        bool.TryParse(ClientDataAccess.CompanySettings.LoadSetting("MappingDisableGeocodingAccuracy", "", false), out DisableGeocodingAccuracy);
+                        bool.TryParse(ClientDataAccess.CompanySettings.LoadSetting("MappingDisableGeocodingAccuracy", ConnectionString, false), out DisableGeocodingAccuracy);
                         break;
                     }
 
