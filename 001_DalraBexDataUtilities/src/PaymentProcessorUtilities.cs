@@ -75,12 +75,11 @@ namespace DalraBex.DataUtilities
 		}
 
 		/// <summary>
-		/// Card type is only copied on the branch without CVV data; a card built with CVV keeps its
-		/// constructor default type.
+		/// Card type is copied on both branches, whether or not CVV data is present.
 		/// </summary>
 		public static PaymentProcessor.Card ToCard(EPCard value)
 		{
-			if (value.CVVData != null) return new PaymentProcessor.Card(value.Number.ToSecureString(), value.ExpMonth, value.ExpYear, value.CVVData);
+			if (value.CVVData != null) return new PaymentProcessor.Card(value.Number.ToSecureString(), value.ExpMonth, value.ExpYear, value.CVVData) { Type = ToCardType(value.CardType) };
 			return new PaymentProcessor.Card(value.Number.ToSecureString(), value.ExpMonth, value.ExpYear)
 			{
 				Type = ToCardType(value.CardType)

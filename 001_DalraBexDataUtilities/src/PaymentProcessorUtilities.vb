@@ -280,7 +280,9 @@ Namespace DalraBex.DataUtilities
             If value Is Nothing Then
                 Return Nothing
             ElseIf value.CVVData IsNot Nothing Then
-                Return New Card(value.Number.ToSecureString, value.ExpMonth, value.ExpYear, value.CVVData)
+                Return New Card(value.Number.ToSecureString, value.ExpMonth, value.ExpYear, value.CVVData) With {
+                    .Type = PaymentProcessorUtilities.ToCardType(value.CardType)
+                }
             Else
                 Return New Card(value.Number.ToSecureString, value.ExpMonth, value.ExpYear) With {
                     .Type = PaymentProcessorUtilities.ToCardType(value.CardType)

@@ -41,4 +41,11 @@ Public Class PaymentTests
         Assert.Throws(Of GatewayException)(Function() gateway.ValidateTransaction(sale))
     End Sub
 
+    <Fact>
+    Public Sub U6_LibraryCardWithCvvKeepsItsTypeWhenConverted()
+        Dim libraryCard As New EPCard With {.Number = "5500000000000004", .ExpMonth = 12, .ExpYear = Date.Today.Year + 1, .CVVData = "123", .CardType = TCardTypes.ctMasterCard}
+
+        Assert.Equal(Card.Types.MasterCard, PaymentProcessorUtilities.ToCard(libraryCard).Type)
+    End Sub
+
 End Class
