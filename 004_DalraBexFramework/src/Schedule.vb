@@ -674,21 +674,21 @@ Public Class Schedule
         Else
             startDate = StartRange
         End If
-        Dim fft As Integer = 1
-        Dim x As DateTime
+        Dim instanceCount As Integer = 1
+        Dim lastInstanceDate As DateTime
         Do
-            Dim occurrences As List(Of ScheduleInstance) = NextOccurence(startDate, fft, True, Nothing)
+            Dim occurrences As List(Of ScheduleInstance) = NextOccurence(startDate, instanceCount, True, Nothing)
             ' NextOccurence must return at least one instance here; an empty list makes Item(-1)
             ' throw ArgumentOutOfRangeException.
-            x = occurrences.Item(occurrences.Count - 1).InstanceDate
+            lastInstanceDate = occurrences.Item(occurrences.Count - 1).InstanceDate
             ' Getting fewer instances than asked means the schedule has ended. This also happens
             ' when a deleted exception or the date range drops one, which stops the walk early.
-            If x >= Today Or occurrences.Count < fft Then
+            If lastInstanceDate >= Today Or occurrences.Count < instanceCount Then
                 Exit Do
             End If
-            fft += 1
+            instanceCount += 1
         Loop
-        Return x
+        Return lastInstanceDate
 
     End Function
 
@@ -867,11 +867,11 @@ Public Class Schedule
         Dim expiredWarning As String = ""
 
         ' Dates use the current culture's short date pattern.
-        Dim end1 As String = StartRange.ToShortDateString
+        Dim effectiveDate As String = StartRange.ToShortDateString
 
 
         If UseDateRange Then
-            end1 &= " through " & EndRange.ToShortDateString & " "
+            effectiveDate &= " through " & EndRange.ToShortDateString & " "
             ' This compares against the machine's local date, not the schedule's time zone.
             If EndRange.Date < Today.Date Then
                 expiredWarning = " (Expired on " & EndRange.ToShortDateString & ")"
@@ -922,7 +922,7 @@ Public Class Schedule
             End If
         End If
 
-        Dim returnString As String = descriptionStartingVerb & middleString & recurrence & " effective " & end1 & pickupString & deliverString & expiredWarning
+        Dim returnString As String = descriptionStartingVerb & middleString & recurrence & " effective " & effectiveDate & pickupString & deliverString & expiredWarning
         ' Collapses the doubled spaces left by pieces such as "3 days " and " weekday". A single
         ' pass turns three spaces into two.
         returnString = returnString.Replace("  ", " ")
