@@ -41,19 +41,19 @@ Public Class DigitalSignature
             ' Raises SignaturesRequested on every read while no bytes are held, so a listener
             ' can fill PickupImageBytes. Bytes that are still absent or fail to decode yield
             ' Nothing.
-            Dim pickupImagae As Image
+            Dim signatureImage As Image
             If _PickupImageBytes Is Nothing Then
                 RaiseEvent SignaturesRequested(Me)
             End If
             If _PickupImageBytes IsNot Nothing Then
                 Using picStream As New IO.MemoryStream(_PickupImageBytes)
                     Try
-                        pickupImagae = FromStream(picStream)
+                        signatureImage = FromStream(picStream)
                     Catch
                     End Try
                 End Using
             End If
-            Return pickupImagae
+            Return signatureImage
         End Get
         Set(value As Image)
             ' Nothing clears the stored bytes. Any other image is re-encoded as PNG, whatever
@@ -81,19 +81,19 @@ Public Class DigitalSignature
     Public Property DeliveryImage() As Image
         Get
             ' Follows the same loading rule as PickupImage and raises the same event.
-            Dim pickupImagae As Image
+            Dim signatureImage As Image
             If _DeliveryImageBytes Is Nothing Then
                 RaiseEvent SignaturesRequested(Me)
             End If
             If _DeliveryImageBytes IsNot Nothing Then
                 Using picStream As New IO.MemoryStream(_DeliveryImageBytes)
                     Try
-                        pickupImagae = FromStream(picStream)
+                        signatureImage = FromStream(picStream)
                     Catch
                     End Try
                 End Using
             End If
-            Return pickupImagae
+            Return signatureImage
         End Get
         Set(value As Image)
             If value Is Nothing Then
