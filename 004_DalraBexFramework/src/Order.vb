@@ -1211,13 +1211,13 @@ Public Class Order
   ''' <param name="target"></param>
   ''' <remarks></remarks>
   Public Sub CopyTo(ByRef target As Object)
-    Dim typeT As System.Type = Me.GetType()
-    Dim typeU As System.Type = target.GetType()
+    Dim sourceType As System.Type = Me.GetType()
+    Dim targetType As System.Type = target.GetType()
 
     'Loop through all properties of the source object
-    For Each prop As System.Reflection.PropertyInfo In typeT.GetProperties()
+    For Each prop As System.Reflection.PropertyInfo In sourceType.GetProperties()
       'Get the output property from the target class
-      Dim outputprop As System.Reflection.PropertyInfo = typeU.GetProperty(prop.Name)
+      Dim outputprop As System.Reflection.PropertyInfo = targetType.GetProperty(prop.Name)
       'Set at output
       If outputprop IsNot Nothing Then
         ' Copies every public property by name. Unlike Copy, it does not check CanWrite.
