@@ -7,8 +7,7 @@ Public Class Compression
             Using decompressioin As GZipStream = New GZipStream(ms, CompressionMode.Decompress)
                 ' The compressed length is used as the read block size, so the output array
                 ' grows in steps of that size.
-                Dim result As Byte() = Me.ExtractBytesFromStream(decompressioin, buffer.Length)
-                Return result
+                Return Me.ExtractBytesFromStream(decompressioin, buffer.Length)
             End Using
         End Using
     End Function

@@ -50,8 +50,7 @@ Public Class Schedule
     <Xml.Serialization.XmlIgnore>
     Public Property PickupTime() As TimeSpan
         Get
-            Dim span As New TimeSpan(0, PickupTimeMinutes, 0)
-            Return span
+            Return New TimeSpan(0, PickupTimeMinutes, 0)
         End Get
         Set
             ' Only whole minutes are kept. 8:30:40 is 510.67 minutes, stored as 511, and reads
@@ -69,8 +68,7 @@ Public Class Schedule
 
     Public Property DueByTime() As TimeSpan
         Get
-            Dim span As New TimeSpan(0, DueByTimeMinutes, 0)
-            Return span
+            Return New TimeSpan(0, DueByTimeMinutes, 0)
         End Get
         Set
             ' Uses the same whole-minute rounding as PickupTime.
