@@ -126,7 +126,7 @@ Public Class Message
     ''' </summary>
     Public Sub Send()
         Dim client As New SmtpClient()
-        client.Send(CType(Me, MailMessage))
+        client.Send(Me)
         RaiseEvent MessageSent(Me, New MessageSentEventArgs(""))
     End Sub
 
