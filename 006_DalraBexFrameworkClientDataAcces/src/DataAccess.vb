@@ -13,26 +13,26 @@ Public MustInherit Class DataAccess
 #Region " Properties & Ctor "
 
     ''' <summary>
-    ''' These are instance fields despite the s_ prefix, so each DataAccess instance holds its
-    ''' own set. Each stays Nothing until its property is first read.
+    ''' These are instance fields, so each DataAccess instance holds its own set. Each stays
+    ''' Nothing until its property is first read.
     ''' </summary>
-    Private s_customers As Customers
-    Private s_invoices As Invoices
-    Private s_locations As Locations
-    Private s_modifiers As Modifiers
-    Private s_orders As Orders
-    Private s_packageTypes As PackageTypes
-    Private s_payments As Payments
-    Private s_priceSets As PriceSets
-    Private s_routes As Routes
-    Private s_statuses As Statuses
-    Private s_userDefinedFields As UserDefinedFields
-    Private s_users As Users
-    Private s_vehicles As Vehicles
-    Private s_vehicleMaintenanceItems As VehicleMaintenanceItems
-    Private s_vehicleTypes As VehicleTypes
-    Private s_workflow As Workflow
-    Private s_zones As Zones
+    Private _customers As Customers
+    Private _invoices As Invoices
+    Private _locations As Locations
+    Private _modifiers As Modifiers
+    Private _orders As Orders
+    Private _packageTypes As PackageTypes
+    Private _payments As Payments
+    Private _priceSets As PriceSets
+    Private _routes As Routes
+    Private _statuses As Statuses
+    Private _userDefinedFields As UserDefinedFields
+    Private _users As Users
+    Private _vehicles As Vehicles
+    Private _vehicleMaintenanceItems As VehicleMaintenanceItems
+    Private _vehicleTypes As VehicleTypes
+    Private _workflow As Workflow
+    Private _zones As Zones
 
     ''' <summary>
     ''' Keys are column names without "@". ValidateMaxLengths strips "@" from parameter names
@@ -44,31 +44,31 @@ Public MustInherit Class DataAccess
         Get
             ' Created on the first read, then the same object is returned to every later
             ' caller on this instance.
-            If s_customers Is Nothing Then
-                s_customers = New Customers()
+            If _customers Is Nothing Then
+                _customers = New Customers()
             End If
 
-            Return s_customers
+            Return _customers
         End Get
     End Property
 
     Protected Friend ReadOnly Property Invoices As Invoices
         Get
-            If s_invoices Is Nothing Then
-                s_invoices = New Invoices()
+            If _invoices Is Nothing Then
+                _invoices = New Invoices()
             End If
 
-            Return s_invoices
+            Return _invoices
         End Get
     End Property
 
     Protected Friend ReadOnly Property Locations As Locations
         Get
-            If s_locations Is Nothing Then
-                s_locations = New Locations()
+            If _locations Is Nothing Then
+                _locations = New Locations()
             End If
 
-            Return s_locations
+            Return _locations
         End Get
     End Property
 
@@ -81,71 +81,71 @@ Public MustInherit Class DataAccess
 
     Protected Friend ReadOnly Property Orders As Orders
         Get
-            If s_orders Is Nothing Then
-                s_orders = New Orders()
+            If _orders Is Nothing Then
+                _orders = New Orders()
             End If
 
-            Return s_orders
+            Return _orders
         End Get
     End Property
 
     Protected Friend ReadOnly Property PackageTypes As PackageTypes
         Get
-            If s_packageTypes Is Nothing Then
-                s_packageTypes = New PackageTypes()
+            If _packageTypes Is Nothing Then
+                _packageTypes = New PackageTypes()
             End If
 
-            Return s_packageTypes
+            Return _packageTypes
         End Get
     End Property
 
     Protected Friend ReadOnly Property Payments As Payments
         Get
-            If s_payments Is Nothing Then
-                s_payments = New Payments()
+            If _payments Is Nothing Then
+                _payments = New Payments()
             End If
 
-            Return s_payments
+            Return _payments
         End Get
     End Property
 
     Protected Friend ReadOnly Property PriceSets As PriceSets
         Get
-            If s_priceSets Is Nothing Then
-                s_priceSets = New PriceSets()
+            If _priceSets Is Nothing Then
+                _priceSets = New PriceSets()
             End If
 
-            Return s_priceSets
+            Return _priceSets
         End Get
     End Property
 
     Protected Friend ReadOnly Property Routes As Routes
         Get
-            If s_routes Is Nothing Then
-                s_routes = New Routes()
+            If _routes Is Nothing Then
+                _routes = New Routes()
             End If
 
-            Return s_routes
+            Return _routes
         End Get
     End Property
 
     Protected Friend ReadOnly Property Statuses As Statuses
         Get
-            If s_statuses Is Nothing Then
-                s_statuses = New Statuses()
+            If _statuses Is Nothing Then
+                _statuses = New Statuses()
             End If
 
-            Return s_statuses
+            Return _statuses
         End Get
     End Property
 
     Protected Friend ReadOnly Property UserDefinedFields As UserDefinedFields
         Get
-            If s_userDefinedFields Is Nothing Then
-                s_userDefinedFields = New UserDefinedFields()
+            If _userDefinedFields Is Nothing Then
+                _userDefinedFields = New UserDefinedFields()
             End If
 
-            Return s_userDefinedFields
+            Return _userDefinedFields
         End Get
     End Property
 
@@ -158,51 +158,51 @@ Public MustInherit Class DataAccess
 
     Protected Friend ReadOnly Property Vehicles As Vehicles
         Get
-            If s_vehicles Is Nothing Then
-                s_vehicles = New Vehicles()
+            If _vehicles Is Nothing Then
+                _vehicles = New Vehicles()
             End If
 
-            Return s_vehicles
+            Return _vehicles
         End Get
     End Property
 
     Protected Friend ReadOnly Property VehicleTypes As VehicleTypes
         Get
-            If s_vehicleTypes Is Nothing Then
-                s_vehicleTypes = New VehicleTypes()
+            If _vehicleTypes Is Nothing Then
+                _vehicleTypes = New VehicleTypes()
             End If
 
-            Return s_vehicleTypes
+            Return _vehicleTypes
         End Get
     End Property
 
     Protected Friend ReadOnly Property VehicleMaintenanceItems As VehicleMaintenanceItems
         Get
-            If s_vehicleMaintenanceItems Is Nothing Then
-                s_vehicleMaintenanceItems = New VehicleMaintenanceItems()
+            If _vehicleMaintenanceItems Is Nothing Then
+                _vehicleMaintenanceItems = New VehicleMaintenanceItems()
             End If
 
-            Return s_vehicleMaintenanceItems
+            Return _vehicleMaintenanceItems
         End Get
     End Property
 
     Protected Friend ReadOnly Property Workflow As Workflow
         Get
-            If s_workflow Is Nothing Then
-                s_workflow = New Workflow()
+            If _workflow Is Nothing Then
+                _workflow = New Workflow()
             End If
 
-            Return s_workflow
+            Return _workflow
         End Get
     End Property
 
     Protected Friend ReadOnly Property Zones As Zones
         Get
-            If s_zones Is Nothing Then
-                s_zones = New Zones()
+            If _zones Is Nothing Then
+                _zones = New Zones()
             End If
 
-            Return s_zones
+            Return _zones
         End Get
     End Property
 
