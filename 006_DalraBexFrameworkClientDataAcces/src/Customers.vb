@@ -773,7 +773,7 @@ Partial Public Class Customers
         Using command As New SQLite.SQLiteCommand("SELECT Orders FROM Invoices WHERE ((Archived = 0) OR (Archived IS NULL)) AND (CustomerID = @CustomerID)", connection)
             command.Parameters.AddWithValue("@CustomerID", customerID)
             Dim chunkList As New List(Of String)
-            Dim unsped As New List(Of String)
+            Dim localOrderLists As New List(Of String)
             Dim operations As New List(Of Guid())
             Using reader As System.Data.SQLite.SQLiteDataReader = command.ExecuteReader()
                 While reader.Read
@@ -795,13 +795,13 @@ Partial Public Class Customers
                 ' original ID string through Orders.OrderListTotal. All other invoices are
                 ' collected and totalled in batches below.
                 If RecordsExist(idList, "Tracking", False) Then
-                    unsped.Add(item)
+                    localOrderLists.Add(item)
                 Else
                     operations.Add(idList.ToArray)
                 End If
             Next
 
-            For Each item As String In unsped
+            For Each item As String In localOrderLists
                 balance += Me.Orders.OrderListTotal(item, False, True)
             Next
 
