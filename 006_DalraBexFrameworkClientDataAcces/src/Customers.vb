@@ -815,8 +815,7 @@ Partial Public Class Customers
                     If hugeList.Count > 200 Or i = operations.Count - 1 Then
                         Dim sw As New Stopwatch
                         sw.Start()
-                        Dim speedTotal As Decimal = GetOrderTotalCost(hugeList.ToArray)
-                        balance += speedTotal
+                        balance += GetOrderTotalCost(hugeList.ToArray)
                         sw.Stop()
                         hugeList.Clear()
                     End If
