@@ -62,9 +62,9 @@ Public Module FrameworkExtensions
       result = "All available branches"
     Else
       Dim selectedBranches As List(Of Branch) = branchList.ToList
-      Dim authorizedBranchesContainsSelectedBranch As Boolean = Branches.AuthorizedBranches.Except({Branch.Global}).All(Function(x) selectedBranches.Contains(x)) 'Do not include the global branch in the Authorized branches
+      Dim allAuthorizedBranchesSelected As Boolean = Branches.AuthorizedBranches.Except({Branch.Global}).All(Function(x) selectedBranches.Contains(x)) 'Do not include the global branch in the Authorized branches
 
-      If authorizedBranchesContainsSelectedBranch Then
+      If allAuthorizedBranchesSelected Then
         result = "All available branches"
       Else
         Dim sb As New StringBuilder
