@@ -105,13 +105,13 @@ Partial Public Class Statuses
         End Using
     End Sub
 
-    Public Function GetItemList(Optional ByVal StatusLevel As Status.OrderStatusBase = 0) As List(Of Status)
+    Public Function GetItemList(Optional ByVal StatusLevel As Status.OrderStatusBase = Status.OrderStatusBase.None) As List(Of Status)
         Dim returnList As New List(Of Status)
 
         Dim sqlQuery As String
-        ' Zero means no level filter. Archived rows are excluded either way, with NULL treated
+        ' None means no level filter. Archived rows are excluded either way, with NULL treated
         ' as not archived.
-        If StatusLevel = 0 Then
+        If StatusLevel = Status.OrderStatusBase.None Then
             sqlQuery = "SELECT * FROM StatusList WHERE (Archived = 0 OR Archived IS NULL) ORDER BY Level, Name COLLATE NOCASE"
         Else
             ' A non-zero level selects a whole band, so level 3 matches Level 3 through 3.99.
