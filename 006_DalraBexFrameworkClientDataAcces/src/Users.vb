@@ -488,13 +488,13 @@ Partial Public Class Users
             Using command As New SQLiteCommand("SELECT ID, LoggedInAsDriver, FirstName, LastName FROM Users WHERE (IsDriver = 1) AND (Archived = 0)", connection)
                 Using reader As SQLiteDataReader = command.ExecuteReader()
                     Do While reader.Read
-                        Dim ds As LiteUser
-                        ds = New LiteUser()
-                        ds.ID = reader.GetGuid("ID")
-                        ds.LoggedInAsDriver = reader.GetBooleanOrDefault("LoggedInAsDriver")
-                        ds.FirstName = reader.GetStringOrDefault("FirstName")
-                        ds.LastName = reader.GetStringOrDefault("LastName")
-                        list.Add(ds)
+                        Dim liteUser As LiteUser
+                        liteUser = New LiteUser()
+                        liteUser.ID = reader.GetGuid("ID")
+                        liteUser.LoggedInAsDriver = reader.GetBooleanOrDefault("LoggedInAsDriver")
+                        liteUser.FirstName = reader.GetStringOrDefault("FirstName")
+                        liteUser.LastName = reader.GetStringOrDefault("LastName")
+                        list.Add(liteUser)
                     Loop
                 End Using
             End Using
@@ -514,13 +514,13 @@ Partial Public Class Users
             Using command As New SQLiteCommand("SELECT ID, LoggedInAsDriver, FirstName, LastName FROM Users WHERE ((Archived = 0) OR (Archived IS NULL)) ORDER BY FirstName COLLATE NOCASE", connection)
                 Using reader As SQLiteDataReader = command.ExecuteReader()
                     Do While reader.Read
-                        Dim ds As LiteUser
-                        ds = New LiteUser()
-                        ds.ID = reader.GetGuid("ID")
-                        ds.LoggedInAsDriver = reader.GetBooleanOrDefault("LoggedInAsDriver")
-                        ds.FirstName = reader.GetStringOrDefault("FirstName")
-                        ds.LastName = reader.GetStringOrDefault("LastName")
-                        list.Add(ds)
+                        Dim liteUser As LiteUser
+                        liteUser = New LiteUser()
+                        liteUser.ID = reader.GetGuid("ID")
+                        liteUser.LoggedInAsDriver = reader.GetBooleanOrDefault("LoggedInAsDriver")
+                        liteUser.FirstName = reader.GetStringOrDefault("FirstName")
+                        liteUser.LastName = reader.GetStringOrDefault("LastName")
+                        list.Add(liteUser)
                     Loop
                 End Using
             End Using
