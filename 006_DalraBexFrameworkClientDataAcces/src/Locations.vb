@@ -553,19 +553,18 @@ Partial Public Class Locations
             Using ts = cn.BeginTransaction
                 Using cmd As New SQLiteCommand("SELECT Archived FROM Destinations WHERE (AddedBy = @CustomerID) AND (ID = @DestinationID)", cn, ts)
 
-                    Dim NeedToInsert As Boolean
+                    Dim RecordFound As Boolean
                     cmd.Parameters.AddWithValue("@CustomerID", customerID)
                     cmd.Parameters.AddWithValue("@DestinationID", locationID)
 
                     'Step 1: determine if the record is already in the Destinations table.
                     Using rs = cmd.ExecuteReader
-                        ' NeedToInsert is True here when the location's AddedBy equals customerID.
-                        ' The name stays as it is, but in this method it means "found".
-                        If rs.Read Then NeedToInsert = True
+                        ' RecordFound is True here when the location's AddedBy equals customerID.
+                        If rs.Read Then RecordFound = True
                         rs.Close()
                     End Using
 
-                    If NeedToInsert = True Then
+                    If RecordFound = True Then
                         'If the record exists in the Destinations table (because AddedBy field actually contains the CustomerID), then ensure that 
                         'the Archived field of the Destinations record is set to 0 and terminate the routine.
                         cmd.CommandText = "UPDATE Destinations SET Archived = 0, ClientChanged = 1 WHERE (ID = @DestinationID)"
@@ -577,10 +576,10 @@ Partial Public Class Locations
                     'Step 2: determine if the record is already in DestinationsCustomersLink table
                     cmd.CommandText = "SELECT DestinationID FROM DestinationsCustomersLink WHERE (CustomerID = @CustomerID) AND (DestinationID = @DestinationID)"
                     Using rs = cmd.ExecuteReader
-                        If rs.Read Then NeedToInsert = True
+                        If rs.Read Then RecordFound = True
                         rs.Close()
                     End Using
-                    If NeedToInsert = True Then
+                    If RecordFound = True Then
                         cmd.CommandText = "UPDATE DestinationsCustomersLink SET Archived = 0, ClientChanged = 1 WHERE (CustomerID = @CustomerID) AND (DestinationID = @DestinationID)"
                         cmd.ExecuteNonQuery()
                         ts.Commit()
