@@ -254,8 +254,8 @@ Public Class PriceSets
                         command.Parameters.AddWithValue("@ID", priceSet.ID)
                         ' SQLite returns COUNT(*) as a 64-bit integer, and DirectCast needs that
                         ' exact Long type.
-                        Dim result2 As Long = DirectCast(command.ExecuteScalar, Long)
-                        If result2 > 0 Then
+                        Dim rowCount As Long = DirectCast(command.ExecuteScalar, Long)
+                        If rowCount > 0 Then
                             sql = "UPDATE PriceSets SET AutoNumberID = @AutoNumberID, Name = @Name, Urgency = @Urgency, DispatcherInstructions = @DispatcherInstructions, CustomerInstructions = @CustomerInstructions, Description = @Description, OrderEntryRequiredFields = @OrderEntryRequiredFields, OrderEntryPaymentRequired = @OrderEntryPaymentRequired, Type = @Type, DueDateTimeOffset = @DueDateTimeOffset, CommissionableAmount = @CommissionableAmount, UseDistanceBaseIfZoneDoesNotApply = @UseDistanceBaseIfZoneDoesNotApply, DisplayOnCustomerWebPortal = @DisplayOnCustomerWebPortal, Schedule = @Schedule, ClientChanged = 1 WHERE ID = @ID"
                         Else
                             ' New rows start unarchived. The UPDATE branch leaves Archived as it
