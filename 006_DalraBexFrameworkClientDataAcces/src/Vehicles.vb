@@ -141,16 +141,16 @@ Public Class Vehicles
                         ' GetItem returns an empty VehicleMaintenance when the definition row
                         ' is missing. In that case Name and the intervals take default values
                         ' instead of failing.
-                        Dim node = Me.VehicleMaintenanceItems.GetItem(MaintenanceItemID)
+                        Dim definition = Me.VehicleMaintenanceItems.GetItem(MaintenanceItemID)
                         Result.Add(
                             New VehicleMaintenanceHistory With {
                                   .ID = reader.GetGuid("ID"),
                                   .MaintenanceItemID = MaintenanceItemID,
-                                  .Name = node.Name,
+                                  .Name = definition.Name,
                                   .Notes = reader.GetStringOrDefault("Notes"),
-                                  .MileageInterval = node.MileageInterval,
-                                  .DateInterval = node.DateInterval,
-                                  .WhicheverComesFirst = node.WhicheverComesFirst,
+                                  .MileageInterval = definition.MileageInterval,
+                                  .DateInterval = definition.DateInterval,
+                                  .WhicheverComesFirst = definition.WhicheverComesFirst,
                                   .Archived = False,
                                   .DateLastPerformed = reader.GetDateTimeOrDefault("DateLastPerformed").ToLocalTime,
                                   .MileageLastPerformed = reader.GetIntegerOrDefault("MileageLastPerformed")
