@@ -4,7 +4,7 @@ Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
-''' Jobs D2-D6 through the data classes on a fresh local data file, then the rules they rest on:
+''' The data classes on a fresh local data file, then the rules they rest on:
 ''' a stale SyncVersion is refused, an action without permission is refused, and a price set's
 ''' zones are found as used and read back at once after a save.
 ''' </summary>

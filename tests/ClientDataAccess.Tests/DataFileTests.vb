@@ -2,8 +2,8 @@ Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
-''' Job D1 (a new local data file, its connection and its settings), then the rule it rests on:
-''' company settings are added only once the server's have come down.
+''' A new local data file, its connection and its settings, then the rule they rest on: company
+''' settings are added only once the server's have come down.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
 Public Class DataFileTests

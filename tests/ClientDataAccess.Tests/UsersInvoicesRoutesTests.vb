@@ -6,7 +6,7 @@ Imports DalraBex.Framework.CompilerExtensions
 Imports Xunit
 
 ''' <summary>
-''' Jobs D7-D17 through the data classes on a fresh local data file (users and pay, vehicles,
+''' The data classes on a fresh local data file (users and pay, vehicles,
 ''' invoices, payments, routes, statuses, user-defined fields, workflow, partners, branches and
 ''' orders), then the rules they rest on: stored permission numbers, user-defined dates kept in
 ''' UTC, invoice totals and overpayment.
