@@ -77,7 +77,7 @@ Public Class PipelineTests
         Assert.Same(hostGenerator, host.NumberGenerator)
     End Sub
 
-    ' E3: the host hands in server functions backed by 001's ExtensionServerFunctions; what the
+    ' The host hands in server functions backed by 001's ExtensionServerFunctions; what the
     ' extension updates through them is kept by the company server and read back from it.
     <Fact>
     Public Sub ServerFunctionsHandedInByTheHostReachTheCompanyServer()
@@ -103,7 +103,7 @@ Public Class PipelineTests
         End Using
     End Sub
 
-    ' E3: the client functions the host hands in forward to 001's ExtensionClientFunctions, which
+    ' The client functions the host hands in forward to 001's ExtensionClientFunctions, which
     ' shows the extension's form over the host's main window and has the main window synchronise.
     <Fact>
     Public Sub ClientFunctionsHandedInByTheHostReachTheMainWindow()
