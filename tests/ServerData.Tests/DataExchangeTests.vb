@@ -9,7 +9,7 @@ Imports RecordType = DalraBex.Framework.DataExchange.RecordType
 Imports ExchangeResult = DalraBex.Framework.DataExchange.ExchangeResult
 
 ''' <summary>
-''' Job U4: orders, data and status updates go to a partner company through the company server;
+''' Orders, data and status updates go to a partner company through the company server;
 ''' then the refusals the code turns into a DataExchangeException.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
@@ -41,7 +41,7 @@ Public Class DataExchangeTests
         IO.Directory.Delete(_folder, True)
     End Sub
 
-    ' U4: a stored order goes to the partner, whose new tracking number is stored on it; a status
+    ' A stored order goes to the partner, whose new tracking number is stored on it; a status
     ' update for it follows.
     <Fact>
     Public Sub AnOrderAndItsStatusUpdateReachThePartner()

@@ -4,7 +4,7 @@ Imports Xunit
 Imports ReportType = DalraBex.DataUtilities.LocalReportStorage.ReportType
 
 ''' <summary>
-''' Job U7: report templates kept in the local report file, published to the company server and
+''' Report templates kept in the local report file, published to the company server and
 ''' synchronised back from it; then the rules of synchronising and the report permissions.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
@@ -28,7 +28,7 @@ Public Class ReportTemplateTests
         IO.Directory.Delete(_folder, True)
     End Sub
 
-    ' U7: add, rename, update, publish and delete a template; synchronising brings the published
+    ' Add, rename, update, publish and delete a template; synchronising brings the published
     ' one back.
     <Fact>
     Public Sub ATemplateIsEditedPublishedAndSynchronisedBack()

@@ -5,7 +5,7 @@ Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
-''' Job U8, as far as it runs here: the copy to the reporting database goes through OLE DB and the
+''' The copy to the reporting database, as far as it runs here: it goes through OLE DB and the
 ''' Access engine (ACE), which Mono lacks, so it is followed up to the rows it reads for copying.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>

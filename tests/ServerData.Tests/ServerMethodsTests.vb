@@ -4,7 +4,7 @@ Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
-''' Job U3: 006 asks for what the local data file lacks, a calling program's host forwards to
+''' 006 asks for what the local data file lacks, a calling program's host forwards to
 ''' ServerMethods and the company server answers; then the rules the answers rest on.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
@@ -38,7 +38,7 @@ Public Class ServerMethodsTests
         IO.Directory.Delete(_folder, True)
     End Sub
 
-    ' U3: an order known only to the server comes back as a Framework Order with its modifier
+    ' An order known only to the server comes back as a Framework Order with its modifier
     ' (named and priced as on the order, valued by its custom input) and its user-defined field.
     <Fact>
     Public Sub AnOrderMissingLocallyIsMappedFromTheServer()
