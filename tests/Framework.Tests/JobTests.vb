@@ -8,13 +8,13 @@ Imports DalraBex.Framework.CompilerExtensions
 Imports Xunit
 
 ''' <summary>
-''' Jobs F1-F10 of the framework, one test each, through its own classes. Expected values are
+''' The framework, one test per area, through its own classes. Expected values are
 ''' worked out by hand from the rules in the code.
 ''' </summary>
 Public Class JobTests
 
     ''' <summary>
-    ''' F1: base 42.50 from the price data; customer adjustment 10% gives 46.75. Accessorials with
+    ''' Base 42.50 from the price data; customer adjustment 10% gives 46.75. Accessorials with
     ''' the adjustment: 20% fuel of 46.75 = 9.35 -> 10.29; weight 23 over 10 in steps of 5 at 2 each =
     ''' 6 -> 6.60; write-in 4 x quantity 3 = 12 (never adjusted). Total 46.75 + 28.89 - 2 = 73.64.
     ''' The order's own -10% overrides the customer's 10%. Pay on the 6 of overweight: 60%
@@ -54,7 +54,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F2: "[10,20),5" and "(0,10],2.5" share 10, so the array does not validate; "[0,10)" and
+    ''' "[10,20),5" and "(0,10],2.5" share 10, so the array does not validate; "[0,10)" and
     ''' "[10,20)" do. Tiers price a tiered modifier; a value no tier fits takes Value.
     ''' </summary>
     <Fact>
@@ -94,7 +94,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F3: Monday-Friday 8:00-17:00, both ends inclusive; due two days out at 9:00 skips the weekend.
+    ''' Monday-Friday 8:00-17:00, both ends inclusive; due two days out at 9:00 skips the weekend.
     ''' </summary>
     <Fact>
     Public Sub F3_PriceSetAvailabilityAndDueDates()
@@ -122,7 +122,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F4: every Monday, Wednesday and Friday from Monday 1 January 2024 (the start itself is the
+    ''' Every Monday, Wednesday and Friday from Monday 1 January 2024 (the start itself is the
     ''' search start, so it is not returned): 3, 5 and 8 January; a deleted 5 January drops out.
     ''' </summary>
     <Fact>
@@ -157,7 +157,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F5: AES and DES round trips, and the method and key recognised from an AES text.
+    ''' AES and DES round trips, and the method and key recognised from an AES text.
     ''' </summary>
     <Fact>
     Public Sub F5_Encryption()
@@ -174,7 +174,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F6: bytes and files through gzip and back.
+    ''' Bytes and files through gzip and back.
     ''' </summary>
     <Fact>
     Public Sub F6_Compression()
@@ -200,7 +200,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F7: the first free item number (case-insensitive), and masks padded to four '#'.
+    ''' The first free item number (case-insensitive), and masks padded to four '#'.
     ''' </summary>
     <Fact>
     Public Sub F7_Identifiers()
@@ -216,7 +216,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F8: the message goes by SMTP to the server that app.config names, a listener on this machine.
+    ''' The message goes by SMTP to the server that app.config names, a listener on this machine.
     ''' </summary>
     <Fact>
     Public Sub F8_MessageSend()
@@ -236,7 +236,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F9: display and storage text of the business objects.
+    ''' Display and storage text of the business objects.
     ''' </summary>
     <Fact>
     Public Sub F9_DisplayAndStorageText()
@@ -295,7 +295,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>
-    ''' F10: the helper extensions and Utils.
+    ''' The helper extensions and Utils.
     ''' </summary>
     <Fact>
     Public Sub F10_HelperExtensionsAndUtils()
