@@ -3,7 +3,7 @@ Imports Xunit
 
 Public Class WebServicesTests
 
-    ' U13: a client built without an address reaches the company server that the library's setting names.
+    ' A client built without an address reaches the company server that the library's setting names.
     <Fact>
     Public Sub U13_ClientReachesTheServerThatTheSettingNames()
         Using server As New StubServer(
