@@ -6,7 +6,7 @@ Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
-''' Job U2: two local data files kept in step through the company server stand-in by SyncManager,
+''' Two local data files kept in step through the company server stand-in by SyncManager,
 ''' then the rules the sync rests on: a conflicting edit, a sync while offline, safe sync, a
 ''' row purged on the server, a new archive date and a restore after an archive.
 ''' </summary>
