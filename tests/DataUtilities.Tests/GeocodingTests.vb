@@ -5,7 +5,7 @@ Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
-''' U5 geocoding and routing. Addresses are geocoded by the Google Maps stand-in, which answers
+''' Geocoding and routing. Addresses are geocoded by the Google Maps stand-in, which answers
 ''' from a gazetteer file that the test writes and names in GOOGLE_MAPS_GAZETTEER, or by the
 ''' company server stand-in, which answers from its own gazetteer table.
 ''' </summary>

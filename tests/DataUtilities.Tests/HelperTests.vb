@@ -4,7 +4,7 @@ Imports DalraBex.DataUtilities.DateTimes
 Imports Xunit
 
 ''' <summary>
-''' U12 helpers: date ranges, data set compression, the scrolling list view and the C#-only
+''' Helpers: date ranges, data set compression, the scrolling list view and the C#-only
 ''' classes. (Microsoft.ACE.CheckIfExists is not run: Mono's OleDbConnection throws
 ''' NotImplementedException when it is made.)
 ''' </summary>

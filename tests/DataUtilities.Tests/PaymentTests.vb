@@ -5,7 +5,7 @@ Imports nsoftware.InPay
 Imports Xunit
 
 ''' <summary>
-''' U6 card payments through PaymentProcessor. The gateway stand-in declines every sale unless a
+''' Card payments through PaymentProcessor. The gateway stand-in declines every sale unless a
 ''' test sets it to approve.
 ''' </summary>
 Public Class PaymentTests
