@@ -52,7 +52,7 @@ Public Class ServerMethodsTests
         Assert.Equal(42.5D, order.CachedTotalCost)
         Assert.Equal(20D, order.CashOnDelivery.AmountToCollect)
         Dim stairs As AccessorialItem = order.Accessorials.Single()
-        Assert.Equal((_modifierID, "Stairs (3 flights)", 15D, 3.0), (stairs.ID, stairs.Name, CDec(stairs.CachedPrice), CDbl(stairs.Value)))
+        Assert.Equal((_modifierID, "Stairs (3 flights)", 15D, 3.0), (stairs.ID, stairs.Name, CDec(stairs.CachedPrice), stairs.Value))
         Assert.Equal(15D, order.TotalAccessorialCharges)
         Assert.Equal({"Handling", "Fragile"}, {order.UserDefinedFields.Single().Label, order.UserDefinedFields.Single().ValueAsString})
     End Sub
