@@ -211,23 +211,23 @@ Public NotInheritable Class Geocoding
                 '
                 ' Make the web method remote call
                 '
-                Dim service As DalraBex.DataUtilities.OTCDService.FindResults = Nothing
+                Dim findResults As DalraBex.DataUtilities.OTCDService.FindResults = Nothing
 
                 Try
-                    service = client.GeocodeAddress(currentCompanyAccountID, location.GetAddressForGeocode(), mappingRegionCode)
+                    findResults = client.GeocodeAddress(currentCompanyAccountID, location.GetAddressForGeocode(), mappingRegionCode)
                 Catch er As Exception
 
                 End Try
 
 
-                ' If GeocodeAddress threw, service is Nothing. The comparison then yields Nothing,
+                ' If GeocodeAddress threw, findResults is Nothing. The comparison then yields Nothing,
                 ' which If treats as false, so the failure path records the address.
-                If service?.NumberFound > 0 Then
+                If findResults?.NumberFound > 0 Then
                     ' Invariant culture keeps "." as the decimal separator, so the "," between
                     ' latitude and longitude stays unambiguous, e.g. "38.8951,-77.0364".
                     ' IsCoordinatesValid parses with the same culture.
-                    newLocation = service.Results(0).FoundLocation.LatLong.Latitude.ToString(CultureInfo.InvariantCulture) & "," &
-                                  service.Results(0).FoundLocation.LatLong.Longitude.ToString(CultureInfo.InvariantCulture)
+                    newLocation = findResults.Results(0).FoundLocation.LatLong.Latitude.ToString(CultureInfo.InvariantCulture) & "," &
+                                  findResults.Results(0).FoundLocation.LatLong.Longitude.ToString(CultureInfo.InvariantCulture)
                     ' The caller's Destination is changed in place before it is saved.
                     location.LatLong = newLocation
                     If context = GeocodingContext.CLIENT Then
@@ -783,10 +783,10 @@ Public NotInheritable Class Geocoding
     ''' Renders a string usable for AddGeocodingFailure()
     ''' </summary>
     Private Shared Function CreateLocationString(location As Framework.Destination) As String
-        Dim _s As String = " "
+        Dim separator As String = " "
         ' Runs of spaces inside Address1 collapse to one; the other fields are only trimmed. "12
         ' Main   St" becomes "12 Main St,City,ST,12345".
-        Dim result As String = _s.Join(_s, location.Address1.Trim().Split(_s.ToCharArray()).Where(Function(x) Not String.IsNullOrWhiteSpace(x)))
+        Dim result As String = separator.Join(separator, location.Address1.Trim().Split(separator.ToCharArray()).Where(Function(x) Not String.IsNullOrWhiteSpace(x)))
 
         result &= "," & location.City.Trim()
         result &= "," & location.State.Trim()
