@@ -302,14 +302,14 @@ Namespace DalraBex.DataUtilities
                     ' the same order, and all three arrays are read as parallel.
                     RaiseEvent DataExchanged(Nothing, New DataExchangedEventArgs(args.Recipient, args.RecordType, dicResults.Keys.ToArray, dicTags.Values.ToArray, dicResults.Values.ToArray))
                 End Using
-            Catch send As DataExchangeException
+            Catch exchangeError As DataExchangeException
                 ' Only a Success entry is downgraded, so a failure code already returned by the
                 ' service is kept. Before the first record currentID is Guid.Empty, and the
                 ' exception carries that as its RecordID.
                 If dicResults.ContainsKey(currentID) AndAlso dicResults(currentID) = Framework.DataExchange.ExchangeResult.Success Then
                     dicResults(currentID) = Framework.DataExchange.ExchangeResult.Failure
                 End If
-                Throw send
+                Throw exchangeError
             Catch ex As Exception
                 If dicResults.ContainsKey(currentID) AndAlso dicResults(currentID) = Framework.DataExchange.ExchangeResult.Success Then
                     dicResults(currentID) = Framework.DataExchange.ExchangeResult.Failure
@@ -422,9 +422,9 @@ Namespace DalraBex.DataUtilities
         Private Sub OnStatusUpdated(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles StatusUpdateWorker.RunWorkerCompleted
             Dim args As StatusUpdateArgs = e.Result(0)
             Dim result As DalraBexMS.DataExchangeResult = e.Result(1)
-            Dim error1 As Exception = TryCast(e.Result(2), Exception)
+            Dim updateError As Exception = TryCast(e.Result(2), Exception)
 
-            RaiseEvent StatusUpdated(sender, New StatusUpdatedEventArgs(args.Recipient, args.OrderID, args.Statuses, args.IncludeSignatures, args.IncludeFileAttachments, result.Result, error1))
+            RaiseEvent StatusUpdated(sender, New StatusUpdatedEventArgs(args.Recipient, args.OrderID, args.Statuses, args.IncludeSignatures, args.IncludeFileAttachments, result.Result, updateError))
 
             TryRunStatusUpdateWorker()
         End Sub
