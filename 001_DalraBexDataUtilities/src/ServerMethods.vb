@@ -451,10 +451,10 @@ Public Module ServerMethods
 
             ' Copies from the first selected modifier whose ID matches, and only that one.
             If order.PriceSet.SelectedModifiers IsNot Nothing Then
-                For Each mod1 In order.PriceSet.SelectedModifiers
-                    If mod1.ID = accessorial.ID Then
-                        accessorial.BasePriceForFlatPercentage = mod1.BasePriceForFlatPercentage
-                        accessorial.CalculationIndex = mod1.CalculationIndex
+                For Each selectedModifier In order.PriceSet.SelectedModifiers
+                    If selectedModifier.ID = accessorial.ID Then
+                        accessorial.BasePriceForFlatPercentage = selectedModifier.BasePriceForFlatPercentage
+                        accessorial.CalculationIndex = selectedModifier.CalculationIndex
                         Exit For
                     End If
                 Next
