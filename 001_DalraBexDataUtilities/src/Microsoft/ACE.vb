@@ -34,8 +34,8 @@ Public Module ACE
         If passed = False And promptForInstall = True Then
             Using form As frmMicrosoftACEPrompt = New frmMicrosoftACEPrompt
                 If form.ShowDialog = DialogResult.Yes Then
-                    Using form2 As frmMicrosoftACE = New frmMicrosoftACE
-                        If form2.ShowDialog = DialogResult.OK Then
+                    Using installForm As frmMicrosoftACE = New frmMicrosoftACE
+                        If installForm.ShowDialog = DialogResult.OK Then
                             passed = True
                         Else
                             passed = False
