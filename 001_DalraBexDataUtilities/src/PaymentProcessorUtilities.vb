@@ -1131,7 +1131,7 @@ Namespace DalraBex.DataUtilities
 
             Dim lineItem_name As _
                 New JProperty("given_name", firstName)
-            Dim lineItem_label As _
+            Dim lineItem_familyName As _
                 New JProperty("family_name", lastName)
             Dim lineItem_email As _
                 New JProperty("email_address", otCustomer.Email)
@@ -1139,20 +1139,20 @@ Namespace DalraBex.DataUtilities
                 New JProperty("address_line_1", otCustomer.Address1)
             Dim lineItem_address2 As _
                 New JProperty("address_line_2", otCustomer.Address2)
-            Dim lineItem_address3 As _
+            Dim lineItem_city As _
                 New JProperty("locality", otCustomer.City)
-            Dim lineItem_address4 As _
+            Dim lineItem_state As _
                 New JProperty("administrative_district_level_1", otCustomer.State)
-            Dim lineItem_address5 As _
+            Dim lineItem_postalCode As _
                 New JProperty("postal_code", otCustomer.PostalCode)
             Dim lineItem_country As _
                 New JProperty("country", otCustomer.Country)
             Dim objectAddress As JObject = New JObject(
                 lineItem_address1,
                 lineItem_address2,
-                lineItem_address3,
-                lineItem_address4,
-                lineItem_address5,
+                lineItem_city,
+                lineItem_state,
+                lineItem_postalCode,
                 lineItem_country
             )
 
@@ -1165,7 +1165,7 @@ Namespace DalraBex.DataUtilities
 
             Dim objectCustomer As JObject = New JObject(
                 lineItem_name,
-                lineItem_label,
+                lineItem_familyName,
                 lineItem_email,
                 New JProperty("address", objectAddress),
                 lineItem_phone,
@@ -1323,11 +1323,11 @@ Namespace DalraBex.DataUtilities
                 New JProperty("address_line_1", otCustomer.Address1)
             Dim lineItem_address2 As _
                 New JProperty("address_line_2", otCustomer.Address2)
-            Dim lineItem_address3 As _
+            Dim lineItem_city As _
                 New JProperty("locality", otCustomer.City)
-            Dim lineItem_address4 As _
+            Dim lineItem_state As _
                 New JProperty("administrative_district_level_1", otCustomer.State)
-            Dim lineItem_address5 As _
+            Dim lineItem_postalCode As _
                 New JProperty("postal_code", otCustomer.PostalCode)
             ' Unlike CreateSquareCustomer, the country here comes from the machine's current
             ' region, not from the customer record.
@@ -1336,9 +1336,9 @@ Namespace DalraBex.DataUtilities
             Dim objectAddress As JObject = New JObject(
                 lineItem_address1,
                 lineItem_address2,
-                lineItem_address3,
-                lineItem_address4,
-                lineItem_address5,
+                lineItem_city,
+                lineItem_state,
+                lineItem_postalCode,
                 lineItem_country
             )
             Dim lineItem_idempotency_key As _
