@@ -267,7 +267,7 @@ Namespace DalraBex.DataUtilities
                 Dim otInPayCard As New EPCard With {
                     .ExpMonth = value.ExpMonth,
                     .ExpYear = value.ExpYear,
-                    .Number = CType(value.Number, SecureString).ToPlainTextString
+                    .Number = value.Number.ToPlainTextString
                 }
                 ' CVV data is copied only when present.
                 If value.CVVData IsNot Nothing Then
@@ -1082,7 +1082,7 @@ Namespace DalraBex.DataUtilities
             If Not gateway.RequiresOAuth OrElse gateway.Type <> Gateway.Types.Square OrElse String.IsNullOrWhiteSpace(sqCustomerId) OrElse otCard Is Nothing Then Return Nothing
 
             ' (select existing card id)
-            Dim last4 As String = CType(otCard.Number, SecureString).ToPlainTextString.Substring(Math.Max(0, CType(otCard.Number, SecureString).ToPlainTextString.Length - 4))
+            Dim last4 As String = otCard.Number.ToPlainTextString.Substring(Math.Max(0, otCard.Number.ToPlainTextString.Length - 4))
             Dim expMonth As Integer = otCard.ExpMonth
             Dim expYear As Integer = otCard.ExpYear
             ' This stays String.Empty, not Nothing, when no card matches. Callers therefore test
