@@ -294,7 +294,7 @@ Namespace DalraBex.DataUtilities
         ''' </summary>
         <Runtime.CompilerServices.Extension()>
         Public Function ToResponse(value As EPResponse) As Response
-            Dim otResponse As New Response With {
+            Return New Response With {
                 .ApprovalCode = value.ApprovalCode,
                 .Approved = value.Approved,
                 .ApprovedAmount = value.ApprovedAmount,
@@ -309,7 +309,6 @@ Namespace DalraBex.DataUtilities
                 .Text = value.Text,
                 .TransactionId = value.TransactionId
             }
-            Return otResponse
         End Function
         ''' <summary>
         ''' Values with no counterpart map to ctUnknown.
