@@ -527,10 +527,9 @@ Public NotInheritable Class Geocoding
     Public Function GetOptimizedRoute(routeStops As List(Of Queue(Of RouteStop)), useNaiveDistance As Boolean, unit As DistanceUnit, start As RouteStop,
         returnToHome As Boolean) As List(Of RouteStop)
         Dim minRoute As List(Of RouteStop) = Nothing
-        ' New Decimal(-1, -1, -1, False, 0) sets all 96 mantissa bits, which is Decimal.MaxValue,
-        ' so the first route's distance always replaces it. If routeStops is empty the loop never
-        ' runs and Nothing is returned.
-        Dim minRouteTotalDist As Decimal = New Decimal(-1, -1, -1, False, 0)
+        ' Starting from Decimal.MaxValue, the first route's distance always replaces it. If
+        ' routeStops is empty the loop never runs and Nothing is returned.
+        Dim minRouteTotalDist As Decimal = Decimal.MaxValue
         Dim routeList As New List(Of Queue(Of RouteStop))()
         Dim currentRoute As New List(Of RouteStop)()
         
@@ -628,7 +627,7 @@ Public NotInheritable Class Geocoding
         ' Decimal.MaxValue is returned when a coordinate is missing. In OptimizeRoute this never
         ' beats the initial minimum, so a queue whose head lacks coordinates is not chosen and its
         ' remaining stops are left out.
-        Return New Decimal(-1, -1, -1, False, 0)
+        Return Decimal.MaxValue
     End Function
 
     ''' <summary>
@@ -655,7 +654,7 @@ Public NotInheritable Class Geocoding
             route.Add(routeStops(startIndex).Dequeue())
         End If
 
-        Dim minDist As Decimal = New Decimal(-1, -1, -1, False, 0)
+        Dim minDist As Decimal = Decimal.MaxValue
         Dim minDistIdx As Integer = -1
 
         ' Only queue heads are candidates, so stops keep their order within each queue. Distance
