@@ -37,7 +37,7 @@ Public Class DataClassTests
     End Function
 
     <Fact>
-    Public Sub D2_CustomerIsCreatedUpdatedArchivedRestoredAndDeleted()
+    Public Sub CustomerIsCreatedUpdatedArchivedRestoredAndDeleted()
         NewDataFileWithUser()
         Dim id As Guid = Guid.NewGuid
         Dim access As New Customers
@@ -66,7 +66,7 @@ Public Class DataClassTests
     End Sub
 
     <Fact>
-    Public Sub D3_LocationIsStoredAndLinkedToCustomers()
+    Public Sub LocationIsStoredAndLinkedToCustomers()
         NewDataFileWithUser()
         Dim customerID As Guid = Guid.NewGuid
         Customers.CreateCustomer(customerID)
@@ -83,7 +83,7 @@ Public Class DataClassTests
     End Sub
 
     <Fact>
-    Public Sub D4_BestZoneIsFoundByPolygonThenPostalCodeThenCity()
+    Public Sub BestZoneIsFoundByPolygonThenPostalCodeThenCity()
         NewDataFileWithUser()
         Dim square As Zone = NewZone("A Square", "", "", "10,10|10,20|20,20|20,10")
         Dim postal As Zone = NewZone("B Postal", "12345,67890", "", "")
@@ -96,7 +96,7 @@ Public Class DataClassTests
     End Sub
 
     <Fact>
-    Public Sub D5_PriceSetKeepsZonesDetailsModifierLinksAndSchedule()
+    Public Sub PriceSetKeepsZonesDetailsModifierLinksAndSchedule()
         NewDataFileWithUser()
         Dim fromZone As Zone = NewZone("From", "1", "", "")
         Dim toZone As Zone = NewZone("To", "2", "", "")
@@ -123,7 +123,7 @@ Public Class DataClassTests
     End Sub
 
     <Fact>
-    Public Sub D6_ModifierGroupKeepsItsMembersAndDropsALinkToItself()
+    Public Sub ModifierGroupKeepsItsMembersAndDropsALinkToItself()
         NewDataFileWithUser()
         Dim access As New Modifiers
         Dim group As New AccessorialItem With {.ID = Guid.NewGuid, .Name = "Extras", .IsGroup = True}

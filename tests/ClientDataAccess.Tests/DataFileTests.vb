@@ -9,7 +9,7 @@ Imports Xunit
 Public Class DataFileTests
 
     <Fact>
-    Public Sub D1_NewDataFileKeepsLocalLoginAndCompanySettings()
+    Public Sub NewDataFileKeepsLocalLoginAndCompanySettings()
         TestDataFile.Create()
         Assert.True(DataFileMaintenance.TestConnection(DataFileMaintenance.DataFileEngine.SQLite))
 

@@ -86,7 +86,7 @@ Public Class UsersInvoicesRoutesTests
     End Function
 
     <Fact>
-    Public Sub D7_DriverSessionAndDeliveredOrderMakeThePayroll()
+    Public Sub DriverSessionAndDeliveredOrderMakeThePayroll()
         NewDataFileWithUser()
         Dim driver As User = NewDriver()
         Dim access As New Users
@@ -103,7 +103,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D8_VehicleKeepsItsTypeAndMaintenance()
+    Public Sub VehicleKeepsItsTypeAndMaintenance()
         NewDataFileWithUser()
         Dim van As New VehicleType With {.ID = Guid.NewGuid, .Name = "Van"}
         Call New VehicleTypes().CreateItem(van)
@@ -126,7 +126,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D9_InvoiceIsNumberedMarkedPaidAndLocked()
+    Public Sub InvoiceIsNumberedMarkedPaidAndLocked()
         NewDataFileWithUser()
         Dim customerID As Guid = Guid.NewGuid
         Dim orderID As Guid = NewOrder(20D)
@@ -146,7 +146,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D10_PaymentsAreStoredTotalledAndCreditIsFound()
+    Public Sub PaymentsAreStoredTotalledAndCreditIsFound()
         NewDataFileWithUser()
         Dim customerID As Guid = Guid.NewGuid
         Dim invoice As Invoice = NewInvoice(customerID, NewOrder(50D))
@@ -165,7 +165,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D11_RouteKeepsItsStopsAsSerialisedOrdersAndItsZones()
+    Public Sub RouteKeepsItsStopsAsSerialisedOrdersAndItsZones()
         Dim userID As Guid = NewDataFileWithUser()
         Dim zone As New Zone With {.ID = Guid.NewGuid, .Name = "Docks", .ZipCodes = "100", .Created = Now, .LastModified = Now}
         Call New Zones().CreateItem(zone)
@@ -188,7 +188,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D12_OrderStatusHistoryGivesTheLatestStatus()
+    Public Sub OrderStatusHistoryGivesTheLatestStatus()
         NewDataFileWithUser()
         Dim access As New Statuses
         Dim atDepot As New Status With {.ID = Guid.NewGuid, .Name = "At depot", .Level = 1.5D}
@@ -206,7 +206,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D13_UserDefinedFieldSetupAndValuesAreKept()
+    Public Sub UserDefinedFieldSetupAndValuesAreKept()
         NewDataFileWithUser()
         Dim access As New UserDefinedFields
         access.SaveColumnSetup(UserDefinedField.RecordTypes.Tracking, New List(Of UserDefinedField) From {
@@ -250,7 +250,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D14_OrderEventIsQueuedOnlyForSubscribedCustomers()
+    Public Sub OrderEventIsQueuedOnlyForSubscribedCustomers()
         NewDataFileWithUser()
         Dim actionID As Guid = Guid.NewGuid
         Dim subscriber As Guid = Guid.NewGuid
@@ -269,7 +269,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D15_PartnerAccountIsReadBackWithItsKey()
+    Public Sub PartnerAccountIsReadBackWithItsKey()
         NewDataFileWithUser()
         Dim account As New PartnershipAccount With {.ID = Guid.NewGuid, .Name = "Acme", .CompanyID = "ACME01", .UserID = Guid.NewGuid,
                                                     .AuthorizationKey = "s3cret-key".ToSecureString, .LastModified = Now}
@@ -286,7 +286,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D16_SwitchedBranchListsItsRecordsAndLinkWritesRefreshTheCache()
+    Public Sub SwitchedBranchListsItsRecordsAndLinkWritesRefreshTheCache()
         Dim userID As Guid = NewDataFileWithUser()
         Dim north As Branch = NewBranch("North")
         Dim south As Branch = NewBranch("South")
@@ -314,7 +314,7 @@ Public Class UsersInvoicesRoutesTests
     End Sub
 
     <Fact>
-    Public Sub D17_OrderIsReadBackWithModifiersItemsFieldsAndPay()
+    Public Sub OrderIsReadBackWithModifiersItemsFieldsAndPay()
         NewDataFileWithUser()
         Dim driver As User = NewDriver()
         Dim modifier As New AccessorialItem With {.ID = Guid.NewGuid, .Name = "Stairs", .Value = 5, .FlatCompensation = 2}

@@ -3,7 +3,7 @@ Imports DalraBex.DataUtilities
 Imports Xunit
 
 ''' <summary>
-''' U10 extension activation: a licence check that goes to the extension directory (the company
+''' Extension activation: a licence check that goes to the extension directory (the company
 ''' server stand-in, which never grants an activation) and falls back to the local cache when the
 ''' directory cannot be reached; and the install log, which goes to the same directory.
 ''' </summary>
@@ -13,7 +13,7 @@ Public Class ExtensionActivationTests
     Private Const DirectorySetting As String = "DalraBex_DataUtilities_DalraBexExtensionDirectory_Extensions"
 
     <Fact>
-    Public Sub U10_ActivationIsRefusedAndTheRefusalIsCached()
+    Public Sub ActivationIsRefusedAndTheRefusalIsCached()
         LocalDataFile.Create()
         Dim productCode As Guid = Guid.NewGuid
         Dim cacheConsulted As Boolean
@@ -34,7 +34,7 @@ Public Class ExtensionActivationTests
     End Sub
 
     <Fact>
-    Public Sub U10_InstallIsLoggedWithTheDirectory()
+    Public Sub InstallIsLoggedWithTheDirectory()
         Dim productCode As Guid = Guid.NewGuid
         Using server As New StubServer()
             server.Serve(DirectorySetting, "DalraBexExtensionDirectory/Extensions.asmx")

@@ -26,7 +26,7 @@ Public Class GeocodingTests
     End Sub
 
     <Fact>
-    Public Sub U5_AddressIsGeocodedAndSavedAndRoutesAreMeasured()
+    Public Sub AddressIsGeocodedAndSavedAndRoutesAreMeasured()
         LocalDataFile.Create()
         UseGazetteer("1600 Pennsylvania Ave NW, Washington, DC, 20500, USA" & vbTab & "38.8977" & vbTab & "-77.0365")
         Dim location As Destination = NewLocation("1600 Pennsylvania Ave NW")
@@ -50,7 +50,7 @@ Public Class GeocodingTests
 
     ' MappingService "2" selects the company's own geocoding service, which the library's setting names.
     <Fact>
-    Public Sub U5_CompanyServiceGeocodesWhenTheSettingSelectsIt()
+    Public Sub CompanyServiceGeocodesWhenTheSettingSelectsIt()
         LocalDataFile.Create()
         Execute("INSERT INTO CompanySettings (ID, Name, Value, Archived) VALUES (@p0, 'MappingService', '2', 0)", Guid.NewGuid)
         Dim location As Destination = NewLocation("1600 Pennsylvania Ave NW")
@@ -66,7 +66,7 @@ Public Class GeocodingTests
     End Sub
 
     <Fact>
-    Public Sub U5_ForcedGeocodeOfAChangedAddressAsksTheGeocoder()
+    Public Sub ForcedGeocodeOfAChangedAddressAsksTheGeocoder()
         LocalDataFile.Create()
         UseGazetteer("1600 Pennsylvania Ave NW, Washington, DC, 20500, USA" & vbTab & "38.8977" & vbTab & "-77.0365")
         Dim location As Destination = NewLocation("1600 Pennsylvania Ave NW")
@@ -80,7 +80,7 @@ Public Class GeocodingTests
     End Sub
 
     <Fact>
-    Public Sub U5_UnknownAddressFailsAndIsNotTriedAgain()
+    Public Sub UnknownAddressFailsAndIsNotTriedAgain()
         LocalDataFile.Create()
         UseGazetteer("1600 Pennsylvania Ave NW, Washington, DC, 20500, USA" & vbTab & "38.8977" & vbTab & "-77.0365")
         Dim location As Destination = NewLocation("1 Nowhere Lane " & Guid.NewGuid.ToString("N"))
@@ -95,7 +95,7 @@ Public Class GeocodingTests
     End Sub
 
     <Fact>
-    Public Sub U5_AddressWithoutPostalCodeIsNotSentToTheService()
+    Public Sub AddressWithoutPostalCodeIsNotSentToTheService()
         LocalDataFile.Create()
         Dim location As New Destination With {.Address1 = "1600 Pennsylvania Ave NW", .City = "Washington", .State = "DC", .PostalCode = "", .Country = ""}
 

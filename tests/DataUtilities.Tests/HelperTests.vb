@@ -20,7 +20,7 @@ Public Class HelperTests
     End Class
 
     <Fact>
-    Public Sub U12_HelpersWork()
+    Public Sub HelpersWork()
         Dim startDate, endDate As Date
         DateTimeRanges.LastMonth(startDate, endDate)
         Dim firstOfThisMonth As New Date(Now.Year, Now.Month, 1)
@@ -43,7 +43,7 @@ Public Class HelperTests
     End Sub
 
     <Fact>
-    Public Sub U12_ThisQuarterRunsFromItsFirstDayToItsLastMoment()
+    Public Sub ThisQuarterRunsFromItsFirstDayToItsLastMoment()
         Dim startDate, endDate As Date
         DateTimeRanges.DateRangeFromSelection(DateTimeRanges.DateRangeSelection.ThisQuarter, startDate, endDate)
         Dim firstOfThisQuarter As New Date(Now.Year, Now.Month - (Now.Month - 1) Mod 3, 1)
@@ -52,7 +52,7 @@ Public Class HelperTests
     End Sub
 
     <Fact>
-    Public Sub U12_CSharpHelpersWork()
+    Public Sub CSharpHelpersWork()
         Dim ds As New DataSet
         ds.Tables.Add("Orders").Columns.Add("Created", GetType(Date))
         DataSetDateTimeMode.SetDateTimeMode(ds, DataSetDateTime.Utc)

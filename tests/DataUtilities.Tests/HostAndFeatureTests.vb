@@ -4,7 +4,7 @@ Imports DalraBex.Framework.ClientDataAccess
 Imports Xunit
 
 ''' <summary>
-''' U1 host start and U11 purchased-feature check.
+''' Host start and the purchased-feature check.
 ''' </summary>
 <Collection(TestDataFile.CollectionName)>
 Public Class HostAndFeatureTests
@@ -13,10 +13,10 @@ Public Class HostAndFeatureTests
         Implements Host.IDataUtilities
     End Class
 
-    ' U1: the host starts the library and hands it the session's local data file; the library's
+    ' The host starts the library and hands it the session's local data file; the library's
     ' own settings (here a payment gateway's login, kept encrypted) then go to that file.
     <Fact>
-    Public Sub U1_StartedLibraryKeepsItsSettingsInTheDataFileItWasGiven()
+    Public Sub StartedLibraryKeepsItsSettingsInTheDataFileItWasGiven()
         LocalDataFile.Create()
         Dim host As Host.IDataUtilities = New TestHost
         Call New HostInterface().Initialize(host)
@@ -31,7 +31,7 @@ Public Class HostAndFeatureTests
     End Sub
 
     <Fact>
-    Public Sub U11_OnlyPurchasedFeaturesAreAvailable()
+    Public Sub OnlyPurchasedFeaturesAreAvailable()
         Dim before As PurchasedFeatures = Features.AvailableFeatures
         Try
             Features.AvailableFeatures = PurchasedFeatures.Billing Or PurchasedFeatures.Extensions
@@ -47,7 +47,7 @@ Public Class HostAndFeatureTests
     End Sub
 
     <Fact>
-    Public Sub U11_NoneIsNeverAvailableAndEverythingOpensAll()
+    Public Sub NoneIsNeverAvailableAndEverythingOpensAll()
         Dim before As PurchasedFeatures = Features.AvailableFeatures
         Try
             Features.AvailableFeatures = PurchasedFeatures.None

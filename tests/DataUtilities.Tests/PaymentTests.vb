@@ -15,7 +15,7 @@ Public Class PaymentTests
     End Function
 
     <Fact>
-    Public Sub U6_CardSaleIsDeclinedUnlessTheGatewayApproves()
+    Public Sub CardSaleIsDeclinedUnlessTheGatewayApproves()
         ' Environments.None keeps nothing in company settings, so the call runs without a data file.
         Dim gateway As New Gateway(Gateway.Types.AuthorizeNet, Environments.None)
         Dim sale As New Transaction(gateway, ValidCard()) With {.InvoiceNumber = "1001", .TransactionAmount = "$25.50"}
@@ -34,7 +34,7 @@ Public Class PaymentTests
     End Sub
 
     <Fact>
-    Public Sub U6_GatewayWithoutStoredCredentialsRefusesTheTransaction()
+    Public Sub GatewayWithoutStoredCredentialsRefusesTheTransaction()
         Dim gateway As New Gateway(Gateway.Types.AuthorizeNet, Environments.None)
         Dim sale As New Transaction(gateway, ValidCard()) With {.TransactionAmount = "10.00"}
 
@@ -42,7 +42,7 @@ Public Class PaymentTests
     End Sub
 
     <Fact>
-    Public Sub U6_LibraryCardWithCvvKeepsItsTypeWhenConverted()
+    Public Sub LibraryCardWithCvvKeepsItsTypeWhenConverted()
         Dim libraryCard As New EPCard With {.Number = "5500000000000004", .ExpMonth = 12, .ExpYear = Date.Today.Year + 1, .CVVData = "123", .CardType = TCardTypes.ctMasterCard}
 
         Assert.Equal(Card.Types.MasterCard, PaymentProcessorUtilities.ToCard(libraryCard).Type)

@@ -21,7 +21,7 @@ Public Class JobTests
     ''' commissionable is 3.60, flat 3.50, 10% is 0.60.
     ''' </summary>
     <Fact>
-    Public Sub F1_OrderPriceCalculation()
+    Public Sub OrderPriceCalculation()
         Dim zoneA As New Zone With {.ID = Guid.NewGuid}, zoneB As New Zone With {.ID = Guid.NewGuid}
         Dim prices As New PriceSet With {.ID = Guid.NewGuid, .Name = "Same day"}
         Using data As New PriceData()
@@ -58,7 +58,7 @@ Public Class JobTests
     ''' "[10,20)" do. Tiers price a tiered modifier; a value no tier fits takes Value.
     ''' </summary>
     <Fact>
-    Public Sub F2_ModifierTiersAndCircularReferences()
+    Public Sub ModifierTiersAndCircularReferences()
         Dim overlapping As AccessorialItem.Tier() = AccessorialItem.Tier.ParseArray("[10,20),5|(0,10],2.5")
         Assert.Equal(AccessorialItem.RangeBehavior.InclusiveExclusive, overlapping(0).Behavior)
         Assert.Equal(AccessorialItem.RangeBehavior.ExclusiveInclusive, overlapping(1).Behavior)
@@ -97,7 +97,7 @@ Public Class JobTests
     ''' Monday-Friday 8:00-17:00, both ends inclusive; due two days out at 9:00 skips the weekend.
     ''' </summary>
     <Fact>
-    Public Sub F3_PriceSetAvailabilityAndDueDates()
+    Public Sub PriceSetAvailabilityAndDueDates()
         Dim weekly As New PriceSetSchedule With {.Availability = PriceSetSchedule.AvailabilityType.Weekly}
         weekly.WeeklyAvailability.Add(New PriceSetSchedule.WeeklyTime With {.StartDay = DayOfWeek.Monday, .EndDay = DayOfWeek.Friday, .StartTime = New TimeSpan(8, 0, 0), .EndTime = New TimeSpan(17, 0, 0)})
         Assert.True(weekly.IsAvailable(New Date(2024, 1, 3, 17, 0, 0)))
@@ -126,7 +126,7 @@ Public Class JobTests
     ''' search start, so it is not returned): 3, 5 and 8 January; a deleted 5 January drops out.
     ''' </summary>
     <Fact>
-    Public Sub F4_RecurringSchedules()
+    Public Sub RecurringSchedules()
         Dim weekly As New Schedule With {.TimeZoneDataString = TimeZoneInfo.Utc.ToSerializedString, .RecurrencePattern = RecurrencePatternType.Weekly, .Frequency = 1,
             .ScheduledDays = DayOfTheWeek.Monday Or DayOfTheWeek.Wednesday Or DayOfTheWeek.Friday, .StartRange = New Date(2024, 1, 1),
             .UsePickupTime = True, .PickupTime = New TimeSpan(13, 5, 0), .UseDueByTime = True, .DueByTime = New TimeSpan(17, 0, 0)}
@@ -160,7 +160,7 @@ Public Class JobTests
     ''' AES and DES round trips, and the method and key recognised from an AES text.
     ''' </summary>
     <Fact>
-    Public Sub F5_Encryption()
+    Public Sub Encryption()
         Dim aes As String = Crypto.EncryptAES("4111 1111 1111 1111", "<ENCRYPTION_KEY_5>")
         Assert.NotEqual("4111 1111 1111 1111", aes)
         Assert.Equal("4111 1111 1111 1111", Crypto.DecryptAES(aes, "<ENCRYPTION_KEY_5>"))
@@ -177,7 +177,7 @@ Public Class JobTests
     ''' Bytes and files through gzip and back.
     ''' </summary>
     <Fact>
-    Public Sub F6_Compression()
+    Public Sub Compression()
         Dim zip As New DalraBex.Framework.Compression()
         Dim data As Byte() = Text.Encoding.UTF8.GetBytes(New String("a"c, 5000) & "courier")
         Dim packed As Byte() = zip.Compress(data)
@@ -203,7 +203,7 @@ Public Class JobTests
     ''' The first free item number (case-insensitive), and masks padded to four '#'.
     ''' </summary>
     <Fact>
-    Public Sub F7_Identifiers()
+    Public Sub Identifiers()
         Assert.Equal("ABC-2", Item.GenerateTrackingNumber("ABC", New Item With {.TrackingID = "ABC-1"}, New Item With {.TrackingID = "ABC-3"}))
         Assert.Equal("ABC-3", Item.GenerateTrackingNumber("ABC", New Item With {.TrackingID = "ABC-1"}, New Item With {.TrackingID = "abc-2"}))
         Assert.Equal("ABC-1", Item.GenerateTrackingNumber("ABC"))
@@ -219,7 +219,7 @@ Public Class JobTests
     ''' The message goes by SMTP to the server that app.config names, a listener on this machine.
     ''' </summary>
     <Fact>
-    Public Sub F8_MessageSend()
+    Public Sub MessageSend()
         Dim smtp = CType(Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp"), Net.Configuration.SmtpSection)
         Dim received As Task(Of String) = SmtpListener.ReceiveOne(smtp.Network.Port)
         Dim mail As New Message With {.Subject = "Order 1001 delivered"}
@@ -239,7 +239,7 @@ Public Class JobTests
     ''' Display and storage text of the business objects.
     ''' </summary>
     <Fact>
-    Public Sub F9_DisplayAndStorageText()
+    Public Sub DisplayAndStorageText()
         Dim nl As String = Environment.NewLine
         Dim stop1 As New Destination With {.CompanyName = "Acme", .ContactName = "Jo Bloggs", .Address1 = "10 Main St", .Address2 = "Suite 5",
             .City = "Springfield", .State = "IL", .PostalCode = "62701", .Country = "USA"}
@@ -298,7 +298,7 @@ Public Class JobTests
     ''' The helper extensions and Utils.
     ''' </summary>
     <Fact>
-    Public Sub F10_HelperExtensionsAndUtils()
+    Public Sub HelperExtensionsAndUtils()
         Assert.Equal(12, "12".ToInt(7))
         Assert.Equal(7, "x".ToInt(7))
         Assert.Equal(9L, "abc".ToLng(9))

@@ -89,7 +89,7 @@ Public Class SyncTests
     End Function
 
     <Fact>
-    Public Sub U2_CustomerCreatedOnOneFileReachesTheOtherAndAnEditComesBack()
+    Public Sub CustomerCreatedOnOneFileReachesTheOtherAndAnEditComesBack()
         Dim id As Guid = NewCustomerOnBothFiles("Acme Couriers")
         Assert.Equal("Acme Couriers", Company(_second, id))
         Assert.Empty(SyncManager.GetItemsChanged().Items)

@@ -5,7 +5,7 @@ Public Class WebServicesTests
 
     ' A client built without an address reaches the company server that the library's setting names.
     <Fact>
-    Public Sub U13_ClientReachesTheServerThatTheSettingNames()
+    Public Sub ClientReachesTheServerThatTheSettingNames()
         Using server As New StubServer(
             "CREATE TABLE Tracking (ID GUID PRIMARY KEY, TotalCost NUMERIC);
              INSERT INTO Tracking VALUES ('11111111-1111-1111-1111-111111111111', 12.5);")
