@@ -23,7 +23,7 @@ Public Module ExtensionClientFunctions
 #Region "Dispose Delegated Form"
 
     ''' <summary>
-    ''' Renews the remoting lease of each registered form while it is shown.
+    ''' Renews the remoting lease of each registered form while it stays registered.
     ''' </summary>
     Private _sponsor As New Runtime.Remoting.Lifetime.ClientSponsor
 
@@ -62,9 +62,10 @@ Public Module ExtensionClientFunctions
     End Function
 
     ''' <summary>
-    ''' Show returns at once, so the Finally unregisters the form right after it appears.
+    ''' Show returns at once, so a form that appears stays registered; the Finally unregisters it only when it was not shown.
     ''' </summary>
     Sub ShowForm(form As Form)
+        Dim shown As Boolean = False
         Try
             If MainForm IsNot Nothing AndAlso form IsNot Nothing Then
                 Try
@@ -75,13 +76,14 @@ Public Module ExtensionClientFunctions
                                 Try
                                     If MainForm.WindowState = FormWindowState.Minimized Then MainForm.WindowState = FormWindowState.Normal
                                     form.Show(CType(MainForm, Form))
+                                    shown = True
                                 Catch ex As Runtime.Remoting.RemotingException
                                     ' Ignore
                                 End Try
                             End Sub)
                     End If
                 Finally
-                    _sponsor.Unregister(form)
+                    If Not shown Then _sponsor.Unregister(form)
                 End Try
             End If
         Catch ex As Threading.ThreadAbortException
