@@ -41,6 +41,7 @@ Public Module Migration
   Private s_isPriorityTablesMigrated As Boolean
   Private s_readProgress As Integer
   Private s_writeProgress As Integer
+  Private s_readTableIndex As Integer
   Private s_migrationProgressTotal As Integer
   Private s_eventHandle As AutoResetEvent
   Private s_readHandle As AutoResetEvent
@@ -171,9 +172,10 @@ Public Module Migration
 
   Public ReadOnly Property LastCustomReportsMigrationDate As Date
     Get
-      Using connection As IDbConnection = DataFileMaintenance.GetConnection(DataFileMaintenance.DataFileEngine.SQLite)
+      If Not File.Exists(LocalReportStorage.GetDataFilePath(DataFileMaintenance.DataFileEngine.SQLite, LocalReportStorage.DBConnections.CustomReports)) Then Return Nothing
+      Using connection As IDbConnection = LocalReportStorage.GetConnection(DataFileMaintenance.DataFileEngine.SQLite, LocalReportStorage.DBConnections.CustomReports)
         Using command As IDbCommand = connection.CreateCommand()
-          If DataFileMaintenance.TableExists("LocalSettings") Then
+          If DataFileMaintenance.TableExists(command, "LocalSettings") Then
             command.CommandText = "SELECT Value FROM LocalSettings WHERE Name = 'LocalCustomReportsMigrationDate'"
             Using reader As SQLiteDataReader = command.ExecuteReader()
               If reader.Read Then
@@ -189,9 +191,10 @@ Public Module Migration
 
   Public ReadOnly Property LastReportTemplatesMigrationDate As Date
     Get
-      Using connection As IDbConnection = DataFileMaintenance.GetConnection(DataFileMaintenance.DataFileEngine.SQLite)
+      If Not File.Exists(LocalReportStorage.GetDataFilePath(DataFileMaintenance.DataFileEngine.SQLite, LocalReportStorage.DBConnections.TemplateModifications)) Then Return Nothing
+      Using connection As IDbConnection = LocalReportStorage.GetConnection(DataFileMaintenance.DataFileEngine.SQLite, LocalReportStorage.DBConnections.TemplateModifications)
         Using command As IDbCommand = connection.CreateCommand()
-          If DataFileMaintenance.TableExists("LocalSettings") Then
+          If DataFileMaintenance.TableExists(command, "LocalSettings") Then
             command.CommandText = "SELECT Value FROM LocalSettings WHERE Name = 'LocalReportTemplatesMigrationDate'"
             Using reader As SQLiteDataReader = command.ExecuteReader()
               If reader.Read Then
@@ -352,6 +355,7 @@ Public Module Migration
       ' Initialize the migration process.
       s_readProgress = 0
       s_writeProgress = 0
+      s_readTableIndex = 0
       s_eventHandle = New AutoResetEvent(False)
       s_migrationStopwatch = Stopwatch.StartNew
       ' The reader reads the target schema through s_writeEngine and may start before the writer.
@@ -370,9 +374,8 @@ Public Module Migration
       End If ' Not IsMigrating
       Return s_migrationTaskSource.Task
     End If ' Not IsMigrating
-    ' The task returned here is created but never started, so it yields -1 only if the caller
-    ' starts it.
-    Return New Task(Of Integer)(Function() -1)
+    ' The task returned here is already completed with -1.
+    Return Task.FromResult(-1)
   End Function ' MigrateDataFileAsync
 
   Public Sub AwaitPriorityTablesCompleted()
@@ -427,24 +430,25 @@ Public Module Migration
 
                 ' Create column mapping.
                 Dim lastColumnIndex = newTable.Columns.Count - 1
-                Dim columnMapping As Integer() = New Integer(lastColumnIndex) {}
-                For i = 0 To lastColumnIndex
+                Dim lastOldColumnIndex = oldTable.Columns.Count - 1
+                Dim columnMapping As Integer() = New Integer(lastOldColumnIndex) {}
+                For i = 0 To lastOldColumnIndex
                   Dim columnName = oldTable.Columns(i).ColumnName
                   Dim oldColumn = oldTable.Columns(columnName)
                   Dim newColumn = newTable.Columns(columnName)
                   ' The mapping is indexed by old ordinal and holds the new ordinal. For example,
                   ' old columns (A, B, C) and new columns (C, A, B) give the mapping [1, 2, 0], so
-                  ' the value of A goes to position 1. The loop runs over the new column count, so
-                  ' the old table needs at least that many columns, and every one of those names
-                  ' must exist in the new table.
-                  columnMapping(oldColumn.Ordinal) = newColumn.Ordinal
+                  ' the value of A goes to position 1. The loop runs over the old column count, and
+                  ' an old column missing from the new table maps to -1 and is skipped.
+                  columnMapping(oldColumn.Ordinal) = If(newColumn IsNot Nothing, newColumn.Ordinal, -1)
                 Next
 
                 ' Store data in queue.
                 Using reader As Common.DbDataReader = GetDataReader(readCommand, tableName)
                   While reader.Read()
                     Dim values = New Object(lastColumnIndex) {}
-                    For i = 0 To lastColumnIndex
+                    For i = 0 To lastOldColumnIndex
+                      If columnMapping(i) < 0 Then Continue For
                       ' Values are placed in the new table's column order. ExecuteInsertQuery
                       ' assigns parameters by position, and InitializeParameters builds those
                       ' parameters in the same schema order.
@@ -504,10 +508,10 @@ Public Module Migration
         ' The old report file is retired only when the copy ran, which requires the source file to
         ' exist.
         DataFileMaintenance.DeprecateFile(LocalReportStorage.GetDataFilePath(oldEngine, type))
-        Return True
       End If ' MigrateReportDataFile
     End If
 
+    Return True
   End Function ' MigrateReportDataFile
 
   Public Function MigrateReportDataFile(ByVal type As LocalReportStorage.DBConnections,
@@ -536,29 +540,30 @@ Public Module Migration
           Using writeConnection As IDbConnection = DataFileMaintenance.GetConnection(newEngine, newStrCon)
             Using writeCommand As IDbCommand = writeConnection.CreateCommand
               For Each tableName In Properties.ReportsTables
-                If DataFileMaintenance.TableExists(readCommand, tableName) Then
+                If DataFileMaintenance.TableExists(readCommand, tableName) AndAlso DataFileMaintenance.TableExists(writeCommand, tableName) Then
 
                   ' Get both table schemas.
                   Dim oldTable = DataFileMaintenance.GetTableSchema(readCommand, tableName)?.Tables(0)
                   Dim newTable = DataFileMaintenance.GetTableSchema(writeCommand, tableName)?.Tables(0)
 
                   ' Create column mapping.
-                  Dim lastColumnIndex = Math.Min(newTable.Columns.Count - 1, oldTable.Columns.Count - 1)
-                  Dim columnMapping As Integer() = New Integer(lastColumnIndex) {}
+                  Dim lastColumnIndex = newTable.Columns.Count - 1
+                  Dim lastOldColumnIndex = oldTable.Columns.Count - 1
+                  Dim columnMapping As Integer() = New Integer(lastOldColumnIndex) {}
 
-                  For i = 0 To lastColumnIndex
+                  For i = 0 To lastOldColumnIndex
                     Dim columnName = oldTable.Columns(i).ColumnName
                     Dim oldColumn = oldTable.Columns(columnName)
                     Dim newColumn = newTable.Columns(columnName)
-                    columnMapping(oldColumn.Ordinal) = newColumn.Ordinal
+                    columnMapping(oldColumn.Ordinal) = If(newColumn IsNot Nothing, newColumn.Ordinal, -1)
                   Next
 
                   ' Store data in queue.
                   Using reader As Common.DbDataReader = GetDataReader(readCommand, tableName)
                     While reader.Read()
                       Dim values As Object() = New Object(lastColumnIndex) {}
-                      For i = 0 To lastColumnIndex
-                        values(columnMapping(i)) = reader.GetValue(i)
+                      For i = 0 To lastOldColumnIndex
+                        If columnMapping(i) >= 0 Then values(columnMapping(i)) = reader.GetValue(i)
                       Next ' i
                       ReportsDataQueue.Enqueue(values)
                     End While ' reader.Read()
@@ -639,6 +644,11 @@ Public Module Migration
     If command IsNot Nothing Then
       command.Parameters.Clear()
       Dim reader As Common.DbDataReader
+      ' The transaction of a previous call is released before a new one begins.
+      If command.Transaction IsNot Nothing Then
+        command.Transaction.Dispose()
+        command.Transaction = Nothing
+      End If ' command.Transaction IsNot Nothing
       If command.GetType Is GetType(SqlCeCommand) Then
         ' When the per-table index exists, SQL Server Compact reads the table in that index's
         ' order.
@@ -1016,6 +1026,7 @@ Public Module Migration
           ' Read data from old database and write to new data file.
           For Each tableName In s_tablesSequence
             s_readState = State.Busy
+            Interlocked.Increment(s_readTableIndex)
             ReadWorker.ReportProgress(s_readProgress)
             ' Cleanup data queue.
             Do While Not DataQueue.IsEmpty
@@ -1104,8 +1115,10 @@ Public Module Migration
       s_isPriorityTablesMigrated = False
 
       WriteWorker.ReportProgress(s_writeProgress, Nothing)
+      Dim writeTableIndex As Integer = 0
       For Each tableName In s_tablesSequence
         s_writeState = State.Busy
+        writeTableIndex += 1
         WriteWorker.ReportProgress(s_writeProgress)
 
         ' Check if priority tables have been migrated.
@@ -1144,8 +1157,9 @@ Public Module Migration
                       ' does not advance it.
                       s_writeProgress += ExecuteInsertQuery(writeCommand, dequeue, ignoreCountCheck)
                     End While
-                  Loop Until DataQueue.IsEmpty AndAlso (s_readState And (State.Error Or State.Canceled Or State.Stopped Or State.Aborted)) > 0
+                  Loop Until DataQueue.IsEmpty AndAlso (Thread.VolatileRead(s_readTableIndex) = writeTableIndex OrElse (s_readState And (State.Error Or State.Canceled Or State.Aborted)) > 0) AndAlso (s_readState And (State.Error Or State.Canceled Or State.Stopped Or State.Aborted)) > 0
                 Catch ex As Exception
+                  Throw
                 Finally
                   ' The commit runs in Finally, so rows inserted before an exception in the loop
                   ' above are kept.
