@@ -126,6 +126,7 @@ Namespace DalraBex.DataUtilities
 					processor.Sale()
 
 				Catch exception As Exception
+					Throw
 				End Try
 
 				Return processor.Response.ToResponse
@@ -280,6 +281,8 @@ Namespace DalraBex.DataUtilities
 							Throw New CardException("Unable to determine type of credit card provided.")
 						Case 705
 							Throw New NotImplementedException
+						Case Else
+							Throw
 					End Select
 				End Try
 
@@ -530,6 +533,7 @@ Namespace DalraBex.DataUtilities
 				For Each requiredField In Me.RequiredFields
 					Select Case requiredField
 						Case Gateway.Fields.CardExpMonth, Gateway.Fields.CardExpYear, Gateway.Fields.CardNumber
+							If transaction.Card Is Nothing Then Throw New CardException("A credit card was not provided.")
 							transaction.Card.Validate()
 
 						Case Gateway.Fields.MerchantLogin
@@ -554,7 +558,9 @@ Namespace DalraBex.DataUtilities
 							End If
 
 						Case Gateway.Fields.SquareLocationId
-							Throw New GatewayException("A location ID was not specified for the payment gateway. Please ensure that a location ID is specified in the General Options > Connections window.")
+							If String.IsNullOrWhiteSpace(transaction.Gateway.GetFieldValue(Gateway.Fields.SquareLocationId)) Then
+								Throw New GatewayException("A location ID was not specified for the payment gateway. Please ensure that a location ID is specified in the General Options > Connections window.")
+							End If
 					End Select
 				Next
 
