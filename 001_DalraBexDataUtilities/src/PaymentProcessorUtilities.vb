@@ -385,6 +385,7 @@ Namespace DalraBex.DataUtilities
             Select Case value
                 Case IchargeGateways.gwAuthorizeNet : otGateway = Gateway.Types.AuthorizeNet
                 Case IchargeGateways.gwSquare : otGateway = Gateway.Types.Square
+                Case IchargeGateways.gwIntuitQuickBooks : otGateway = Gateway.Types.IntuitQuickBooks
             End Select
             Return otGateway
         End Function
@@ -802,7 +803,10 @@ Namespace DalraBex.DataUtilities
                         End If
 
                         ' (get square locations)
-                        GetSquareLocations(gateway)
+                        Dim sqLocations As List(Of Tuple(Of String, String)) = GetSquareLocations(gateway)
+                        If sqLocations Is Nothing OrElse sqLocations.Count = 0 Then
+                            Throw New Exception("Square locations could not be retrieved. Please log-in and try again.")
+                        End If
 
                     Case Gateway.Types.IntuitQuickBooks
                         ' (make sure gateway has been authenticated)
@@ -919,11 +923,12 @@ Namespace DalraBex.DataUtilities
                 ' (get square locations)
                 If Not gateway.IsOAuthValid Then RequestOAuthRefresh(gateway)
                 If gateway.IsOAuthValid Then
+                    wc.Headers("Authorization") = String.Format("Bearer {0}", gateway.OAuthAccessToken)
                     locationList = wc.DownloadString("locations")
                 End If
 
             Catch ex As WebException
-                If CType(ex.Response, HttpWebResponse).StatusCode = HttpStatusCode.Unauthorized Then
+                If TryCast(ex.Response, HttpWebResponse)?.StatusCode = HttpStatusCode.Unauthorized Then
                     ' (square: invalid authorization, trigger logout)
                     ' n/a
                 End If
@@ -1209,8 +1214,8 @@ Namespace DalraBex.DataUtilities
             ' (get customer's SQ Customer Id)
             Dim customerId As String = GetSquareCustomerId(gateway, otCustomer)
 
-            ' (get customer's card Id)
-            Return GetSquareCustomerCardId(gateway, customerId, otCard)
+            ' (create customer's card)
+            Return CreateSquareCustomerCard(gateway, customerId, otCard)
         End Function
 
         Public Function CreateSquareCustomerCard(ByRef gateway As Gateway, sqCustomerId As String, otCard As Card) As String
