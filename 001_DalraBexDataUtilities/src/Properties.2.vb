@@ -8,9 +8,9 @@ Partial Public Module Properties
 			Return s_localDataConnectionString
 		End Get
 		Set(value As String)
-			' Option Compare Text makes this comparison case-insensitive. A new value that differs
-			' only in letter case is not stored.
-			If s_localDataConnectionString <> value Then
+			' This comparison is ordinal, so it ignores Option Compare Text. A new value that differs
+			' only in letter case is stored.
+			If Not String.Equals(s_localDataConnectionString, value, StringComparison.Ordinal) Then
 				s_localDataConnectionString = value
 			End If
 		End Set
@@ -21,7 +21,7 @@ Partial Public Module Properties
 			Return s_loginDataConnectionString
 		End Get
 		Set(value As String)
-			If s_loginDataConnectionString <> value Then
+			If Not String.Equals(s_loginDataConnectionString, value, StringComparison.Ordinal) Then
 				s_loginDataConnectionString = value
 			End If
 		End Set
