@@ -48,15 +48,18 @@ Public Class ReportsSyncManager
                 Dim exported As Integer = 0
                 Dim data As DataSet
                 Dim innerEx As Exception
+                Dim pageStartVersion As Long
                 Do
                     'Fetch data, possibly multiple times
                     Try
                         ' A failed fetch leaves an empty DataSet, so Tables.Count is 0 and this
                         ' table's loop ends. Sync then moves on to the next table.
-                        data = GetTableData(tableName, MaxSyncVersion(tableName), maxRecordsPerPage)
+                        pageStartVersion = MaxSyncVersion(tableName)
+                        data = GetTableData(tableName, pageStartVersion, maxRecordsPerPage)
                     Catch ex As Exception
                         data = New DataSet
                         innerEx = ex
+                        Properties.LastReportsSyncContainsError = True
                     End Try
 
                     If data.Tables.Count > 0 Then
@@ -125,6 +128,7 @@ Public Class ReportsSyncManager
                             ' Server rows flagged ClientChanged are not overwritten. This column
                             ' only exists because SQLNewTable appends it to every table.
                             sql &= " WHERE (ID = @ID) AND ((ClientChanged = 0) OR (ClientChanged IS NULL))"
+                            cmd.Parameters.Add("@ID", ConvertTypeToOleDbType(data.Tables(0).Columns("ID").DataType), 0, "ID")
 
                             cmd.CommandText = sql
 
@@ -140,7 +144,7 @@ Public Class ReportsSyncManager
                         ' server's MAX(SyncVersion), so it starts after the highest version just
                         ' inserted. For example, a page ending at 5400 makes the next query ask
                         ' for versions above 5400.
-                        If data.Tables(0).Rows.Count = maxRecordsPerPage Then
+                        If data.Tables(0).Rows.Count = maxRecordsPerPage AndAlso Convert.ToInt64(data.Tables(0).Rows(data.Tables(0).Rows.Count - 1)("SyncVersion")) > pageStartVersion Then
                             Continue Do
                         Else
                             Exit Do
@@ -313,7 +317,7 @@ Public Class ReportsSyncManager
                             Try
                                 cmd.ExecuteNonQuery()
                             Catch ex As Exception
-
+                                MsgBox(ex.Message)
                             End Try
                         End If
                     Next
