@@ -404,7 +404,7 @@ Public Class AccessorialItem
 									End If
 								Case InputField.Dimensions
 									If Me.Volume > Me.ApplicableRangeLower And Me.Volume < Me.ApplicableRangeUpper Then
-										returnValue = Me.Value.ToDecimal() * Math.Ceiling((Me.Volume().ToDecimal() / Me.CalculatedThreshold.ToDecimal()) / calcStepValueDec)
+										returnValue = Me.Value.ToDecimal() * Math.Ceiling((Me.Volume().ToDecimal() / If(Me.CalculatedThreshold.ToDecimal() <> 0, Me.CalculatedThreshold.ToDecimal(), 1)) / calcStepValueDec)
 									End If
 								Case InputField.Custom
 									If Me._CustomInput > Me.ApplicableRangeLower And Me._CustomInput < Me.ApplicableRangeUpper Then
@@ -452,7 +452,7 @@ Public Class AccessorialItem
 									End If
 								Case InputField.Dimensions
 									If Me.Volume > Me.ApplicableRangeLower And Me.Volume < Me.ApplicableRangeUpper Then
-										returnValue = Me.Value.ToDecimal() * Math.Ceiling((Me.Volume().ToDecimal() / Me.CalculatedThreshold.ToDecimal()) / calcStepValueDec) / 100 * Me.BasePrice.ToDecimal()
+										returnValue = Me.Value.ToDecimal() * Math.Ceiling((Me.Volume().ToDecimal() / If(Me.CalculatedThreshold.ToDecimal() <> 0, Me.CalculatedThreshold.ToDecimal(), 1)) / calcStepValueDec) / 100 * Me.BasePrice.ToDecimal()
 									End If
 								Case InputField.Custom
 									If Me._CustomInput > Me.ApplicableRangeLower And Me._CustomInput < Me.ApplicableRangeUpper Then
