@@ -1678,16 +1678,16 @@ QuantityCalculation:
                 tier.Behavior = If(values(0) = SYMBOL_EXCLUSIVE_LOWER, RangeBehavior.LowerExclusive, RangeBehavior.LowerInclusive)
 
                 ' Apply values
-                tier.Start = Decimal.Parse(values(1))
-                ' Numbers are read with the current culture here, unlike Parse, which is
-                ' invariant.
-                tier.End = Decimal.Parse(values(2))
+                tier.Start = Decimal.Parse(values(1), Globalization.CultureInfo.InvariantCulture)
+                ' Numbers are read with the invariant culture, as ToClipboardString writes
+                ' them.
+                tier.End = Decimal.Parse(values(2), Globalization.CultureInfo.InvariantCulture)
 
                 ' Apply behavior
                 tier.Behavior = tier.Behavior Or If(values(3) = SYMBOL_INCLUSIVE_UPPER, RangeBehavior.UpperInclusive, RangeBehavior.UpperExclusive)
 
                 ' Apply values
-                tier.Value = Decimal.Parse(values(4))
+                tier.Value = Decimal.Parse(values(4), Globalization.CultureInfo.InvariantCulture)
             Else
                 Throw New FormatException("clipboardText value was malformed")
             End If
