@@ -3,6 +3,7 @@ Imports System.Runtime.CompilerServices
 Imports System.Security
 Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
+Imports System.Globalization
 #End Region
 Namespace CompilerExtensions
     ''' <summary> A string extensions class.</summary>
@@ -21,8 +22,12 @@ Namespace CompilerExtensions
                 ' throws inside the Try and yields "". Example: "123456789" with 4 visible gives
                 ' "●●●●●6789".
                 Dim valuePtr = Marshal.SecureStringToBSTR(value)
-                Dim valueStr = Marshal.PtrToStringBSTR(valuePtr)
-                Return New String("●"c, valueStr.Length - visibleCharacters) & valueStr.Substring(valueStr.Length - visibleCharacters, visibleCharacters)
+                Try
+                    Dim valueStr = Marshal.PtrToStringBSTR(valuePtr)
+                    Return New String("●"c, valueStr.Length - visibleCharacters) & valueStr.Substring(valueStr.Length - visibleCharacters, visibleCharacters)
+                Finally
+                    Marshal.ZeroFreeBSTR(valuePtr)
+                End Try
             Catch ex As Exception
                 Return ""
             End Try
@@ -42,8 +47,12 @@ Namespace CompilerExtensions
                 ' The result is an ordinary managed string holding the plain text. A null value
                 ' yields "" through the catch.
                 Dim valuePtr = Marshal.SecureStringToBSTR(value)
-                Dim valueStr = Marshal.PtrToStringBSTR(valuePtr)
-                Return valueStr
+                Try
+                    Dim valueStr = Marshal.PtrToStringBSTR(valuePtr)
+                    Return valueStr
+                Finally
+                    Marshal.ZeroFreeBSTR(valuePtr)
+                End Try
             Catch ex As Exception
                 Return ""
             End Try
@@ -120,12 +129,12 @@ Namespace CompilerExtensions
         <Extension()>
         Public Function ToLng(ByVal str As String, ByVal defaultValue As Int64) As Long
             Try
-                ' Empty or null text returns 0, not defaultValue. Only malformed text returns
-                ' defaultValue, and overflow is rethrown.
+                ' Empty, null or malformed text returns defaultValue, and overflow is
+                ' rethrown.
                 If Not String.IsNullOrEmpty(str) Then
                     Return Int64.Parse(str)
                 Else
-                    Return 0
+                    Return defaultValue
                 End If
             Catch ex As OverflowException
                 Throw
@@ -220,9 +229,9 @@ Namespace CompilerExtensions
         Public Function ToDateTimeAdjusted(ByVal str As String, ByVal destinationTimeZone As TimeZoneInfo) As DateTime
             If Not String.IsNullOrEmpty(str) Then
                 Dim d As DateTime
-                If DateTime.TryParse(str, d) Then
-                    ' The parsed value is treated as UTC whatever the text says. Text carrying an
-                    ' offset or a Z parses with Local kind, which ConvertTimeFromUtc throws on.
+                If DateTime.TryParse(str, CultureInfo.CurrentCulture, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal, d) Then
+                    ' Text without a zone is treated as UTC. Text carrying an offset or a Z is
+                    ' adjusted to UTC before the conversion.
                     ' Empty or unparseable text gives MinValue with no conversion.
                     d = TimeZoneInfo.ConvertTimeFromUtc(d, destinationTimeZone)
                 Else
@@ -281,9 +290,9 @@ Namespace CompilerExtensions
         <Extension()>
         Public Function IsMatch(ByVal value As String, ByVal regularExpression As String, ByVal matchEntirely As Boolean) As Boolean
             ' \A and \z anchor the whole string, and \z also rejects a trailing newline. The
-            ' pattern is not grouped, so with top-level alternation such as "a|b" the anchors
-            ' attach only to the outer branches. A Nothing value throws.
-            Return Regex.IsMatch(value, If(matchEntirely, "\A" & regularExpression & "\z", regularExpression))
+            ' pattern is grouped, so top-level alternation such as "a|b" stays inside the
+            ' anchors. A Nothing value throws.
+            Return Regex.IsMatch(value, If(matchEntirely, "\A(?:" & regularExpression & ")\z", regularExpression))
         End Function
 
         ''' <summary> Returns the left characters of a string or everything if the string is not long enough. If the string is Nothing, returns an empty string.

@@ -154,8 +154,7 @@ Namespace CompilerExtensions
 
 
         ''' <summary>
-        ''' Null or empty input returns 0, not defaultValue. Other parse failures return
-        ''' defaultValue, and overflow is rethrown.
+        ''' Null, empty or malformed input returns defaultValue, and overflow is rethrown.
         ''' </summary>
         <System.Runtime.CompilerServices.Extension()>
         Public Function ToLng(ByVal str As String, ByVal defaultValue As Int64) As Int64
@@ -163,7 +162,7 @@ Namespace CompilerExtensions
                 If Not String.IsNullOrEmpty(str) Then
                     Return Int64.Parse(str)
                 Else
-                    Return 0
+                    Return defaultValue
                 End If
             Catch ex As OverflowException
                 '# Value too large, leave "unhandled" and fix bad data.
@@ -259,15 +258,15 @@ Namespace CompilerExtensions
 
 
         ''' <summary>
-        ''' The parsed value is treated as UTC. A string carrying "Z" or an offset parses as Local
-        ''' kind, which ConvertTimeFromUtc rejects with ArgumentException.
+        ''' Text without a zone is treated as UTC. Text carrying "Z" or an offset is adjusted to UTC
+        ''' before the conversion.
         ''' </summary>
         <Runtime.CompilerServices.Extension()>
         Public Function ToDateTimeAdjusted(str As String, destinationTimeZone As System.TimeZoneInfo) As DateTime
             'Returns DateTime.MinValue when string is null, empty or unconvertible
             If Not String.IsNullOrEmpty(str) Then
                 Dim result As DateTime
-                If DateTime.TryParse(str, result) Then
+                If DateTime.TryParse(str, Globalization.CultureInfo.CurrentCulture, Globalization.DateTimeStyles.AssumeUniversal Or Globalization.DateTimeStyles.AdjustToUniversal, result) Then
                     Return System.TimeZoneInfo.ConvertTimeFromUtc(result, destinationTimeZone)
                 Else
                     Return DateTime.MinValue
@@ -330,9 +329,9 @@ Namespace CompilerExtensions
         <System.Runtime.CompilerServices.Extension()>
         Public Function IsMatch(ByVal value As String, ByVal regularExpression As String, ByVal matchEntirely As Boolean) As Boolean
             ' \A and \z anchor to the whole input, and \z does not allow a trailing newline the
-            ' way $ would. In "a|b" the anchors bind only to the outer branches, so an alternation
-            ' needs its own group.
-            Return Regex.IsMatch(value, If(matchEntirely, "\A" & regularExpression & "\z", regularExpression))
+            ' way $ would. The pattern is grouped, so an alternation such as "a|b" stays inside the
+            ' anchors.
+            Return Regex.IsMatch(value, If(matchEntirely, "\A(?:" & regularExpression & ")\z", regularExpression))
 
         End Function
 
