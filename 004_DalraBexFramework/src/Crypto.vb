@@ -122,7 +122,12 @@ Public Module Crypto
                             Using cryptoStream As CryptoStream = New CryptoStream(memoryStream, decryptor, CryptoStreamMode.Read)
 
                                 Dim plainTextBytes = New Byte(cipherTextBytes.Length - 1) {}
-                                Dim decryptedByteCount As Integer = cryptoStream.Read(plainTextBytes, 0, plainTextBytes.Length)
+                                Dim decryptedByteCount As Integer = 0
+                                Dim readCount As Integer
+                                Do
+                                    readCount = cryptoStream.Read(plainTextBytes, decryptedByteCount, plainTextBytes.Length - decryptedByteCount)
+                                    decryptedByteCount += readCount
+                                Loop While readCount > 0 AndAlso decryptedByteCount < plainTextBytes.Length
                                 memoryStream.Close()
                                 cryptoStream.Close()
                                 Return Encoding.UTF8.GetString(plainTextBytes, 0, decryptedByteCount)
@@ -311,6 +316,8 @@ Public Module Crypto
             Next
 
 
+            AEScount = AESDic.Count
+            DEScount = DESDic.Count
             If AEScount > 0 AndAlso DEScount > 0 Then
                 Return New Tuple(Of EncryptionMethod, String())(EncryptionMethod.Unknown, AESDic.Keys.ToArray.Union(DESDic.Keys.ToArray).ToArray)
             ElseIf AEScount > 1 Then
