@@ -21,8 +21,9 @@ Public Module Culture
   ''' </summary>
   Public Function GetWorkweek(ByRef targetCulture As CultureInfo) As DayOfWeek()
     Dim workdays As New List(Of DayOfWeek)
-    ' Needs a specific culture such as de-DE; a neutral culture has no region.
-    Dim region As String = New RegionInfo(targetCulture.Name).TwoLetterISORegionName
+    ' Needs a specific culture such as de-DE; a neutral or invariant culture has no region and
+    ' falls back to the default Monday–Friday week.
+    Dim region As String = If(targetCulture.IsNeutralCulture OrElse String.IsNullOrEmpty(targetCulture.Name), String.Empty, New RegionInfo(targetCulture.Name).TwoLetterISORegionName)
 
     Dim firstDay As DayOfWeek = GetWorkweekStart(region)
     Dim lastDay As DayOfWeek = GetWorkweekEnd(region)
