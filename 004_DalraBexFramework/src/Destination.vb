@@ -285,14 +285,14 @@ Public Class Destination
     End Function
 
     ''' <summary>
-    ''' Uses the same day filter as GetAvailabilityStart and returns the smallest EndTime among the
-    ''' covering entries. With the entries above, Wednesday gives 14:00. Returns TimeSpan.Zero when
+    ''' Uses the same day filter as GetAvailabilityStart and returns the largest EndTime among the
+    ''' covering entries. With the entries above, Wednesday gives 17:00. Returns TimeSpan.Zero when
     ''' nothing covers the day.
     ''' </summary>
     Public Function GetAvailabilityEnd(ByVal dayOfWeek As DayOfWeek) As TimeSpan
         Dim hours = From x In Me.HoursOfAvailability Where x.StartDay <= dayOfWeek AndAlso x.EndDay >= dayOfWeek
         If hours.Count > 0 Then
-            Return hours.Min(Function(x) x.EndTime)
+            Return hours.Max(Function(x) x.EndTime)
         Else
             Return TimeSpan.Zero
         End If

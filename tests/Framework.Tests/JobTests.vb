@@ -250,7 +250,7 @@ Public Class JobTests
         stop1.HoursOfAvailability = DestinationHoursOfAvailabilityHelper.Parse("1,5,08:00:00,17:00:00|3,3,10:00:00,14:00:00")
         Assert.Equal("1,5,08:00:00,17:00:00|3,3,10:00:00,14:00:00", stop1.ToAvailabilityString())
         Assert.Equal(New TimeSpan(8, 0, 0), stop1.GetAvailabilityStart(DayOfWeek.Wednesday))
-        Assert.Equal(New TimeSpan(14, 0, 0), stop1.GetAvailabilityEnd(DayOfWeek.Wednesday))
+        Assert.Equal(New TimeSpan(17, 0, 0), stop1.GetAvailabilityEnd(DayOfWeek.Wednesday))
         Assert.Equal(TimeSpan.Zero, stop1.GetAvailabilityStart(DayOfWeek.Sunday))
 
         Dim account As New Customer With {.Company = "Acme", .Name = "Jo Bloggs", .Address1 = "1 Elm", .City = "Austin", .State = "TX", .PostalCode = "78701", .Country = "USA"}
