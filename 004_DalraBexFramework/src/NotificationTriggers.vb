@@ -32,6 +32,7 @@ Public Class Message
                 'Email and multi-SMS do not have the 160-character limit.
                 _Body = value
             End If
+            MyBase.Body = _Body
         End Set
     End Property
 
@@ -63,8 +64,9 @@ Public Class Message
     End Enum
 
     Public Shadows Sub Send()
-        Dim mailer As New SmtpClient  'Uses the configuration file's settings by default
-        mailer.Send(Me)
+        Using mailer As New SmtpClient  'Uses the configuration file's settings by default
+            mailer.Send(Me)
+        End Using
 
         ' This is raised only after Send returns. If Send throws, MessageSent is never raised.
         RaiseEvent MessageSent(Me, New MessageSentEventArgs(""))

@@ -125,8 +125,9 @@ Public Class Message
     ''' and always with an empty message.
     ''' </summary>
     Public Sub Send()
-        Dim client As New SmtpClient()
-        client.Send(Me)
+        Using client As New SmtpClient()
+            client.Send(Me)
+        End Using
         RaiseEvent MessageSent(Me, New MessageSentEventArgs(""))
     End Sub
 
