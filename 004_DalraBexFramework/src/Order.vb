@@ -157,9 +157,8 @@ Public Class Order
   ''' </summary>
   ''' <remarks></remarks>
   Public Sub SnapshotOriginalVersion()
-    ' The snapshot is made on a thread-pool thread. Right after this returns, OriginalVersion may
-    ' still hold the previous snapshot or Nothing.
-    Threading.ThreadPool.QueueUserWorkItem(AddressOf Me.CloneMe)
+    ' The snapshot is made on the calling thread, so OriginalVersion holds it when this returns.
+    CloneMe()
   End Sub
 
   Private Sub CloneMe()
@@ -713,8 +712,9 @@ Public Class Order
               retVal = Me.PriceSet.GetPrice(Me.Pickup?.Location?.Zone, Me.Delivery?.Location?.Zone, provider, connectionString).ToDecimal
               retVal = Math.Round(retVal, My.Computer.Info.InstalledUICulture.NumberFormat.CurrencyDecimalDigits, MidpointRounding.AwayFromZero)
             Catch ex As Exception
-              ' Errors from showing the message are swallowed, so a failed zone lookup always ends
-              ' with a base of 0.
+              ' Without a user interface the error is passed on. Otherwise errors from showing the
+              ' message are swallowed, so a failed zone lookup ends with a base of 0.
+              If Not Environment.UserInteractive Then Throw
               Try
                 MsgBox("Price calculation may be incomplete because of an error. Contact Customer Service for additional assistance." & vbNewLine & vbNewLine & "Error: PS-Z4" & vbNewLine & vbNewLine & "Details: " & ex.Message)
               Catch
@@ -727,7 +727,7 @@ Public Class Order
             ' pricing when the price set allows it. The customer adjustment is passed as False so
             ' that this outer call applies it only once.
             If retVal = 0 And Me.PriceSet.UseDistanceBaseIfZoneDoesNotApply Then
-              retVal = GetBasePrice(BasePriceTypes.Mileage, False, provider, connectionString, useCachedPrice, returnCommissionableAmount).ToDecimal
+              retVal = GetBasePrice(BasePriceTypes.Mileage, False, provider, connectionString, useCachedPrice, False).ToDecimal
             End If
 
           End If
@@ -934,8 +934,8 @@ Public Class Order
   End Sub
 
   ''' <summary>
-  ''' Set only by GetOrderTotal. Every other caller of BasePriceForAccessorial gets the value left
-  ''' by the last GetOrderTotal call, or 0 before any such call.
+  ''' Set by GetOrderTotal and GetOrderTotalDifference. Every other caller of BasePriceForAccessorial
+  ''' gets the value left by the last such call, or 0 before any such call.
   ''' </summary>
   Private TempBasePriceWithoutAdjustment As Double
 
@@ -1112,8 +1112,8 @@ Public Class Order
 
 
     ' Returns an empty string when nothing differs, and otherwise one bulleted line per changed
-    ' price. Percentage modifiers read TempBasePriceWithoutAdjustment as the last GetOrderTotal
-    ' call left it.
+    ' price. Percentage modifiers read TempBasePriceWithoutAdjustment, recalculated here.
+    TempBasePriceWithoutAdjustment = GetBasePrice(type, False, provider, connectionString, False, False)
     For Each ai As AccessorialItem In Accessorials.FindAll(Function(accItem) accItem.LinkArchived = False)
       Dim pickupZoneID, deliveryZoneID As Guid
       If _Pickup.Location IsNot Nothing Then
@@ -1219,8 +1219,8 @@ Public Class Order
       'Get the output property from the target class
       Dim outputprop As System.Reflection.PropertyInfo = targetType.GetProperty(prop.Name)
       'Set at output
-      If outputprop IsNot Nothing Then
-        ' Copies every public property by name. Unlike Copy, it does not check CanWrite.
+      If outputprop IsNot Nothing AndAlso outputprop.CanWrite Then
+        ' Copies every writable public property by name.
         outputprop.SetValue(target, prop.GetValue(Me, Nothing), Nothing)
       End If
     Next
