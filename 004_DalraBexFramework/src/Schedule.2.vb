@@ -321,9 +321,9 @@ Public Class Schedule
             ' Zero is written back as 1 so AddDays always advances.
             If _Frequency = 0 Then _Frequency = 1
 
-            ' Daily candidates count from today's local date, not from StartDate. With a Frequency
-            ' of 2, the days are today, today+2, today+4, and so on.
-            nextDate = localNow.Date
+            ' Daily candidates count from StartDate's local date. With a Frequency of 2, the days
+            ' are StartDate+2, StartDate+4, and so on.
+            nextDate = StartDate.Date
 
             Do Until nInstances.Count >= NumberOfInstances
 
@@ -336,7 +336,7 @@ Public Class Schedule
                 If StartDate.Date < nextDate Then
                     If UsePickupTime Then
                         If Not nextDate < StartRange.Date Then
-                            If localNow.TimeOfDay < PickupTime Then
+                            If nextDate > localNow.Date OrElse localNow.TimeOfDay < PickupTime Then
                                 If Not nInstances.Contains(StartDate.Date) Then CanAdd = True
                             End If
                         End If
@@ -570,7 +570,7 @@ Public Class Schedule
                 Do Until nInstances.Count >= NumberOfInstances
                     If UseDateRange AndAlso (StartDate.Date >= EndRange.Date) Then Exit Do
 
-                    Dim list As List(Of Date) = GetRelativeDay(TimeZoneInfo.ConvertTimeToUtc(StartDate, TimeZoneData)) ' Days in current month of StartDate
+                    Dim list As List(Of Date) = GetRelativeDay(StartDate) ' Days in current month of StartDate
                     ' No matching days means the month is skipped without producing an instance.
                     If list.Count = 0 Then GoTo Hack
                     Dim day As Date
@@ -729,6 +729,7 @@ Hack:
         Do
             ' True pins "now" to valueDate so instances before today are returned.
             instances = Me.NextOccurence(valueDate, instanceCount, True)
+            If instances.Count = 0 Then Exit Do
             day = instances(instances.Count - 1).InstanceDate
 
             ' Today is the machine's local date, not the date in TimeZoneData. Fewer instances
@@ -900,6 +901,7 @@ Hack:
             period = "AM"
             If stringHour > 11 Then period = "PM"
             If stringHour > 12 Then stringHour = stringHour - 12
+            If stringHour = 0 Then stringHour = 12
             formattedPickupTime = String.Format("{0:D}:{1:0#} {2}", stringHour, PickupTime.Minutes, period)
         End If
         Dim includePickupTime As String
@@ -917,6 +919,7 @@ Hack:
             period = "AM"
             If stringHour > 11 Then period = "PM"
             If stringHour > 12 Then stringHour = stringHour - 12
+            If stringHour = 0 Then stringHour = 12
             formattedPickupTime = String.Format("{0:D}:{1:0#} {2}", stringHour, DueByTime.Minutes, period)
         End If
         Dim includeDueTime As String = ""

@@ -157,10 +157,9 @@ Public Class Schedule
             If Frequency = 0 Then
                 Frequency = 1
             End If
-            ' The daily cadence is counted from today's local date, not from StartRange or the
-            ' last run. With Frequency 2 the candidates are today, today + 2, today + 4, and so
-            ' on, subject to the checks below.
-            Dim currentDailyDate As Date = localNow.Date
+            ' The daily cadence is counted from the search start's local date. With Frequency 2
+            ' the candidates are start + 2, start + 4, and so on, subject to the checks below.
+            Dim currentDailyDate As Date = searchStartDate.Date
             While returnList.Count < numberOfInstances
                 ' Check that we haven't passed the end of the schedule range
                 If UseDateRange AndAlso searchStartDate.Date >= EndRange.Date Then
@@ -170,7 +169,7 @@ Public Class Schedule
                 Dim includeVal As Boolean = False
                 If searchStartDate.Date < currentDailyDate Then
                     If UsePickupTime Then
-                        If currentDailyDate >= StartRange.Date AndAlso localNow.TimeOfDay < PickupTime Then
+                        If currentDailyDate >= StartRange.Date AndAlso (currentDailyDate > localNow.Date OrElse localNow.TimeOfDay < PickupTime) Then
                             ' searchstartdate is before daily date
                             ' StartRange is before daily date
                             ' localnow is before pickuptime
@@ -495,7 +494,7 @@ Public Class Schedule
                     End If
 
                     'get a day and increase the month value to the next time the inner loop should start;
-                    Dim daysofthismonth As List(Of DateTime) = GetRelativeDay(TimeZoneInfo.ConvertTimeToUtc(searchStartDate, TimeZoneData))
+                    Dim daysofthismonth As List(Of DateTime) = GetRelativeDay(searchStartDate)
                     ' An empty list means no day in the month fits DayOfTheMonth. The pass moves
                     ' on one cycle instead of indexing into the empty list.
                     If daysofthismonth.Count = 0 Then
@@ -676,8 +675,8 @@ Public Class Schedule
         Dim lastInstanceDate As DateTime
         Do
             Dim occurrences As List(Of ScheduleInstance) = NextOccurence(startDate, instanceCount, True, Nothing)
-            ' NextOccurence must return at least one instance here; an empty list makes Item(-1)
-            ' throw ArgumentOutOfRangeException.
+            ' A schedule with no instance left ends the walk with the last date found.
+            If occurrences.Count = 0 Then Exit Do
             lastInstanceDate = occurrences.Item(occurrences.Count - 1).InstanceDate
             ' Getting fewer instances than asked means the schedule has ended. This also happens
             ' when a deleted exception or the date range drops one, which stops the walk early.
@@ -888,7 +887,8 @@ Public Class Schedule
             If pickupHour > 12 Then
                 pickupHour -= 12
             End If
-            ' 13:05 prints "1:05 PM", 12:30 prints "12:30 PM", and hour 0 prints as "0:xx AM".
+            If pickupHour = 0 Then pickupHour = 12
+            ' 13:05 prints "1:05 PM", 12:30 prints "12:30 PM", and hour 0 prints as "12:xx AM".
             time = String.Format("{0:D}:{1:0#} {2}", pickupHour, PickupTime.Minutes, ampm)
         End If
 
@@ -907,6 +907,7 @@ Public Class Schedule
             If deliverHour > 12 Then
                 deliverHour -= 12
             End If
+            If deliverHour = 0 Then deliverHour = 12
             ' time is reused, so pickupString must be built before this line overwrites it.
             time = String.Format("{0:D}:{1:0#} {2}", deliverHour, DueByTime.Minutes, ampm1)
         End If
