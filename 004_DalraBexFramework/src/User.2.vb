@@ -69,7 +69,9 @@ Public Class User
                 Using ms As New MemoryStream(_PictureBytes)
                     ' FromStream throws an ArgumentException when the bytes are not a readable
                     ' image. Bytes written by the setter are always PNG, so they decode.
-                    result = Image.FromStream(ms)
+                    Using decoded As Image = Image.FromStream(ms)
+                        result = New Bitmap(decoded)
+                    End Using
                 End Using
             End If
 
@@ -103,7 +105,7 @@ Public Class User
     ''' Gets the <see cref="User.Picture"/> property as a Base64 encoded string.
     ''' </summary>
     ''' <value>The base64 string.</value>
-    <DisplayName("Nothing")> _
+    <DisplayName(Nothing)> _
     Public ReadOnly Property PictureImageBase64 As String
         Get
             ' This is Base64 of the stored PNG bytes, which makes it about 4/3 of their size. For
