@@ -46,12 +46,11 @@ Public Class DigitalSignature
                 RaiseEvent SignaturesRequested(Me)
             End If
             If _PickupImageBytes IsNot Nothing Then
-                Using picStream As New IO.MemoryStream(_PickupImageBytes)
-                    Try
-                        signatureImage = FromStream(picStream)
-                    Catch
-                    End Try
-                End Using
+                ' The stream stays open for the image's life, as FromStream requires.
+                Try
+                    signatureImage = FromStream(New IO.MemoryStream(_PickupImageBytes))
+                Catch
+                End Try
             End If
             Return signatureImage
         End Get
@@ -86,12 +85,11 @@ Public Class DigitalSignature
                 RaiseEvent SignaturesRequested(Me)
             End If
             If _DeliveryImageBytes IsNot Nothing Then
-                Using picStream As New IO.MemoryStream(_DeliveryImageBytes)
-                    Try
-                        signatureImage = FromStream(picStream)
-                    Catch
-                    End Try
-                End Using
+                ' The stream stays open for the image's life, as FromStream requires.
+                Try
+                    signatureImage = FromStream(New IO.MemoryStream(_DeliveryImageBytes))
+                Catch
+                End Try
             End If
             Return signatureImage
         End Get

@@ -39,9 +39,8 @@ Public Class User
         Get
             Dim img As Image = Nothing
             If Not _PictureBytes Is Nothing Then
-                Using mStream As New IO.MemoryStream(_PictureBytes)
-                    img = Image.FromStream(mStream)
-                End Using
+                Dim mStream As New IO.MemoryStream(_PictureBytes)
+                img = Image.FromStream(mStream)
             End If
             Return img
         End Get
@@ -59,7 +58,7 @@ Public Class User
     ''' <summary>
     ''' Nothing when no picture is set, otherwise the stored PNG bytes in Base64.
     ''' </summary>
-    <DisplayName("Nothing")> Public ReadOnly Property PictureImageBase64 As String
+    <DisplayName(Nothing)> Public ReadOnly Property PictureImageBase64 As String
         Get
             If _PictureBytes Is Nothing Then
                 Return Nothing

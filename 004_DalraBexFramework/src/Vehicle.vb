@@ -52,9 +52,8 @@ Public Class Vehicle
         Get
             Dim result As Image = Nothing
             If _PictureBytes IsNot Nothing Then
-                Using ms As New MemoryStream(_PictureBytes)
-                    result = Image.FromStream(ms)
-                End Using
+                ' The stream stays open for the image's life, as Image.FromStream requires.
+                result = Image.FromStream(New MemoryStream(_PictureBytes))
             End If
             Return result
         End Get
