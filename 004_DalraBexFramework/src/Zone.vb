@@ -1,4 +1,5 @@
 Imports System.Collections.Generic
+Imports System.Globalization
 Imports System.Runtime.Serialization.Formatters.Binary
 
 <Serializable()>
@@ -32,11 +33,11 @@ Public Class Zone
       Dim yval As Double
       If Me._PolygonPoints Is Nothing Then Return list
       ' Points are separated by "|" and coordinates by ",". For example, "1.5,2|3,4" gives {1.5,2}
-      ' and {3,4}. Malformed points are skipped silently. Double.TryParse uses the current
+      ' and {3,4}. Malformed points are skipped silently. Double.TryParse uses the invariant
       ' culture's number format.
       For Each Point As String In Me._PolygonPoints.Split(CChar("|"))
         Dim values As String() = Point.Split(","c)
-        If values.Count = 2 AndAlso Double.TryParse(values.First, xval) AndAlso Double.TryParse(values.Last, yval) Then list.Add(New Double() {xval, yval})
+        If values.Count = 2 AndAlso Double.TryParse(values.First, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, xval) AndAlso Double.TryParse(values.Last, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, yval) Then list.Add(New Double() {xval, yval})
         values = Nothing
       Next
       Return list
