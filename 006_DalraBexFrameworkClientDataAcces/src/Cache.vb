@@ -22,22 +22,25 @@ Friend Module Cache
 
   Public Function GetObjectFromCache(Of T)(cacheItemName As String, cacheTimeInSeconds As Integer, objectSettingFunction As Func(Of T)) As T
     Dim defaultCache As ObjectCache = MemoryCache.Default
-    Dim itemFromCacheCast As T = defaultCache(cacheItemName)
+    Dim itemFromCache As Object = defaultCache(cacheItemName)
+    Dim itemFromCacheCast As T = itemFromCache
 
-    If defaultCache(cacheItemName) Is Nothing Then
+    If itemFromCache Is Nothing Then
       Dim lockTaken As Boolean = False
 
       Try
-        itemFromCacheCast = defaultCache(cacheItemName)
+        Dim policy As New CacheItemPolicy With {.AbsoluteExpiration = DateTimeOffset.Now.AddSeconds(cacheTimeInSeconds)}
+        Dim newItem As T = objectSettingFunction.Invoke()
 
-        If defaultCache(cacheItemName) Is Nothing Then
-          Dim policy As New CacheItemPolicy With {.AbsoluteExpiration = DateTimeOffset.Now.AddSeconds(cacheTimeInSeconds)}
+        s_semaphoreSlim.Wait()
+        lockTaken = True
+        itemFromCache = defaultCache(cacheItemName)
 
-          itemFromCacheCast = objectSettingFunction.Invoke()
-
-          s_semaphoreSlim.Wait()
-          lockTaken = True
+        If itemFromCache Is Nothing Then
+          itemFromCacheCast = newItem
           defaultCache.Set(cacheItemName, itemFromCacheCast, policy)
+        Else
+          itemFromCacheCast = itemFromCache
         End If
       Catch ex As Exception
         Throw
