@@ -124,7 +124,7 @@ Public NotInheritable Class CompanySettings
         ' Saving an unchanged value (compared case-sensitively) writes nothing and leaves
         ' ClientChanged untouched.
         If Not LoadSetting(name).Equals(value) Then
-            Using command As New SQLiteCommand("UPDATE CompanySettings SET Name = @Name, Value = @Value, LargeValue = @LargeValue, ClientChanged = 1 WHERE Name = @Name", connection)
+            Using command As New SQLiteCommand("UPDATE CompanySettings SET Name = @Name, Value = @Value, LargeValue = @LargeValue, ClientChanged = 1 WHERE Name = @Name COLLATE NOCASE", connection)
                 command.Parameters.AddWithValue("@Name", name)
 
                 ' Exactly one of Value and LargeValue holds the text and the other is set to NULL,
