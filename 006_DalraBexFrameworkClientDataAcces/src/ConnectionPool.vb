@@ -56,6 +56,7 @@ Public Class ConnectionPool
             If connectionExist Then
                 SyncLock s_threadConnectionMapLocker
                     conn = s_threadConnectionMap(threadId)
+                    s_threadMap(threadId) = Thread.CurrentThread
                 End SyncLock
                 ' Is the connection closed?
                 If conn.State = ConnectionState.Closed Then
@@ -145,6 +146,7 @@ Public Class ConnectionPool
 
         s_sharedLoginConnection?.Close()
         s_sharedLoginConnection?.Dispose()
+        s_sharedLoginConnection = Nothing
     End Sub
 
     ''' <summary>
