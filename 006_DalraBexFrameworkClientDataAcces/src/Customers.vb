@@ -407,11 +407,12 @@ Partial Public Class Customers
                             Dim changes As DataTable = customer.CompanyNamesDataSet.Tables("CompanyNames").GetChanges
                             If changes IsNot Nothing Then
                                 For Each row As DataRow In changes.Rows
+                                    Dim version As DataRowVersion = If(row.RowState = DataRowState.Deleted, DataRowVersion.Original, DataRowVersion.Current)
                                     command.Parameters.Clear()
-                                    command.Parameters.AddWithValue("@ID", row("ID"))
+                                    command.Parameters.AddWithValue("@ID", row("ID", version))
                                     command.Parameters.AddWithValue("@CustomerID", customerID)
-                                    command.Parameters.AddWithValue("@CompanyName", row("CompanyName"))
-                                    command.Parameters.AddWithValue("@Archived", row("Archived"))
+                                    command.Parameters.AddWithValue("@CompanyName", row("CompanyName", version))
+                                    command.Parameters.AddWithValue("@Archived", row("Archived", version))
 
                                     If row.RowState = DataRowState.Added Then
                                         ' A new row without an ID gets a fresh GUID for the
@@ -423,6 +424,7 @@ Partial Public Class Customers
                                         Try
                                             command.ExecuteNonQuery()
                                         Catch ex As Exception
+                                            row.AcceptChanges()
                                             row.SetModified()
                                         End Try
                                     End If
@@ -446,14 +448,15 @@ Partial Public Class Customers
                             Dim changes As DataTable = customer.SubaccountsDataSet.Tables("CustomerSubaccounts").GetChanges
                             If changes IsNot Nothing Then
                                 For Each row As DataRow In changes.Rows
+                                    Dim version As DataRowVersion = If(row.RowState = DataRowState.Deleted, DataRowVersion.Original, DataRowVersion.Current)
                                     command.Parameters.Clear()
-                                    command.Parameters.AddWithValue("@ID", row("ID"))
+                                    command.Parameters.AddWithValue("@ID", row("ID", version))
                                     command.Parameters.AddWithValue("@CustomerID", customerID)
-                                    command.Parameters.AddWithValue("@Name", row("Name"))
-                                    command.Parameters.AddWithValue("@Email", row("Email"))
-                                    command.Parameters.AddWithValue("@Phone", row("Phone"))
-                                    command.Parameters.AddWithValue("@Password", row("Password"))
-                                    command.Parameters.AddWithValue("@Archived", row("Archived"))
+                                    command.Parameters.AddWithValue("@Name", row("Name", version))
+                                    command.Parameters.AddWithValue("@Email", row("Email", version))
+                                    command.Parameters.AddWithValue("@Phone", row("Phone", version))
+                                    command.Parameters.AddWithValue("@Password", row("Password", version))
+                                    command.Parameters.AddWithValue("@Archived", row("Archived", version))
 
                                     If row.RowState = DataRowState.Added Then
                                         If command.Parameters("@ID").Value Is DBNull.Value Then
@@ -463,6 +466,7 @@ Partial Public Class Customers
                                         Try
                                             command.ExecuteNonQuery()
                                         Catch ex As Exception
+                                            row.AcceptChanges()
                                             row.SetModified()
                                         End Try
                                     End If
