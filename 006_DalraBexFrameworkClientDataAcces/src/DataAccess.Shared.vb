@@ -47,6 +47,7 @@ Partial Public MustInherit Class DataAccess
 
         ' Checking and filling under the lock loads each table's schema once. A fill for one
         ' table blocks lookups for every other table until it finishes.
+        Dim template As DataSet
         SyncLock s_templateDataSets
             If Not s_templateDataSets.ContainsKey(tableName) Then
                 Using command As New SQLiteCommand(String.Format("SELECT * FROM {0}", tableName), connection)
@@ -61,11 +62,13 @@ Partial Public MustInherit Class DataAccess
                     End Using
                 End Using
             End If
+
+            ' Clone copies structure only, so callers can fill their copy without touching the
+            ' cached template.
+            template = s_templateDataSets(tableName).Clone
         End SyncLock
 
-        ' Clone copies structure only, so callers can fill their copy without touching the
-        ' cached template.
-        Return s_templateDataSets(tableName).Clone
+        Return template
     End Function
 
     Public Function ValidateMaxLengths(parameters As DbParameterCollection) As Dictionary(Of String, Integer)
