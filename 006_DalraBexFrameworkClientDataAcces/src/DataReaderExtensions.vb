@@ -239,9 +239,7 @@ Public Module DataReaderExtensions
       Dim bytes As Byte() = reader.GetValue(ordinal)
 
       If bytes IsNot Nothing Then
-        Using stream As New MemoryStream(bytes)
-          loadedImage = Drawing.Image.FromStream(stream)
-        End Using
+        loadedImage = Drawing.Image.FromStream(New MemoryStream(bytes))
       End If
 
       Return loadedImage
@@ -368,7 +366,7 @@ Public Module DataReaderExtensions
       If TypeOf value Is T Then
         Return DirectCast(value, T)
       Else
-        Return Nothing
+        Return defaultValue
       End If
     End If
   End Function
