@@ -83,7 +83,7 @@ Public Class Invoices
             Using reader = command.ExecuteReader()
                 If reader.Read Then
                     Dim orderID As Guid
-                    For Each s As String In reader.GetStringOrDefault("Orders")?.Split({","c}, StringSplitOptions.RemoveEmptyEntries)
+                    For Each s As String In If(reader.GetStringOrDefault("Orders"), "").Split({","c}, StringSplitOptions.RemoveEmptyEntries)
                         If Guid.TryParse(s, orderID) Then
                             total += DataAccess.GetValue(Of Decimal)(connection, orderID, "Tracking", "TotalCost", False)
                         End If
@@ -280,9 +280,9 @@ Public Class Invoices
             Case InvoicePaidType.PaidOnly
                 Return " AND (Paid = 1)"
             Case InvoicePaidType.UnpaidOnly
-                ' In SQL, `Paid <> 1` is not true when Paid is NULL, so this filter leaves out
-                ' rows with no Paid value.
-                Return " AND (Paid <> 1)"
+                ' In SQL, `Paid <> 1` is not true when Paid is NULL, so rows with no Paid value
+                ' are matched explicitly.
+                Return " AND (Paid <> 1 OR Paid IS NULL)"
             Case Else
                 Return ""
         End Select
@@ -312,8 +312,8 @@ Public Class Invoices
             ' The range is half-open: an invoice dated exactly at endDate is excluded.
             Using command As New SQLiteCommand("SELECT ID FROM Invoices WHERE (CustomerID = @CustomerID)" & PaidInvoiceSQL(paidType) & " AND (InvoiceDate >= @StartDate) AND (InvoiceDate < @EndDate) AND (Archived = 0 OR Archived IS NULL)", connection)
                 command.Parameters.AddWithValue("@CustomerID", customerID)
-                command.Parameters.AddWithValue("@StartDate", startDate)
-                command.Parameters.AddWithValue("@EndDate", endDate)
+                command.Parameters.AddWithValue("@StartDate", startDate.ToUniversalTimeForSQLParameter)
+                command.Parameters.AddWithValue("@EndDate", endDate.ToUniversalTimeForSQLParameter)
                 Using reader As SQLiteDataReader = command.ExecuteReader
                     While reader.Read
                         Dim id = reader.GetGuid("ID")
