@@ -131,7 +131,7 @@ Public NotInheritable Class LocalSettings
     ' skipped too.
     If Not LocalSettings.LoadSetting(name).Equals(value) Then
 
-      Using cmd As SQLiteCommand = New SQLiteCommand("UPDATE LocalSettings SET Name = @Name, Value = @Value WHERE Name = @Name", connection)
+      Using cmd As SQLiteCommand = New SQLiteCommand("UPDATE LocalSettings SET Name = @Name, Value = @Value WHERE Name = @Name COLLATE NOCASE", connection)
 
         cmd.Parameters.AddWithValue("@Name", name)
         cmd.Parameters.AddWithValue("@Value", value)
