@@ -19,12 +19,17 @@ Partial Public Class Modifiers
   End Class
 
   ''' <summary>
-  ''' This cache has no expiry and no removal. UpdateZoneBasedLookupTable and
-  ''' ArchiveZoneBasedLookupTable do not touch it, so a table already read keeps its first loaded
-  ''' value for the life of this instance.
+  ''' This cache has no expiry. CreateZoneBasedLookupTable, UpdateZoneBasedLookupTable and
+  ''' ArchiveZoneBasedLookupTable remove the table's entry, so the next read loads it again.
   ''' </summary>
   Private cachedZoneLookupTables As New List(Of CachedZoneLookupTable)
   Private lockerCachedZoneLookupTables As New Object
+
+  Private Sub RemoveCachedZoneLookupTable(ByVal tableID As Guid)
+    SyncLock lockerCachedZoneLookupTables
+      cachedZoneLookupTables.RemoveAll(Function(tbl) tbl.ID = tableID)
+    End SyncLock
+  End Sub
 
 
   ''' <summary>
@@ -41,13 +46,13 @@ Partial Public Class Modifiers
 
   Public Function GetItem(ByVal itemID As Guid) As AccessorialItem
     Using connection = GetConnection()
-      Return GetItem(connection, itemID, False)
+      Return GetItem(connection, itemID, True)
     End Using
   End Function
 
   Public Function GetItem(ByVal itemID As Guid, ByVal propertiesToIgnore As String()) As AccessorialItem
     Using connection = GetConnection()
-      Return GetItem(connection, itemID, False, propertiesToIgnore)
+      Return GetItem(connection, itemID, True, propertiesToIgnore)
     End Using
   End Function
 
@@ -180,8 +185,8 @@ Partial Public Class Modifiers
             table = reader.GetDeserializedBlobOrDefault(Of AccessorialItem.ZoneBasedLookupTable)("TableData")
           End If
         End Using
-        ' A miss is cached too, so an ID with no active row keeps returning the empty table
-        ' without querying again. The lock covers only the list, so two threads can both miss
+        ' A miss is cached too, so an ID with no active row returns the empty table without
+        ' querying again until that table is created. The lock covers only the list, so two threads can both miss
         ' and both add; Find then returns the first entry.
         SyncLock lockerCachedZoneLookupTables
           cachedZoneLookupTables.Add(New CachedZoneLookupTable(itemID, table))
@@ -265,11 +270,13 @@ Partial Public Class Modifiers
       End Using
     End Using
 
-    ' The tracker is cleared once for the whole list, so visits accumulate across all linked
-    ' modifiers, unlike GetModifiers, which clears it before each one.
-    circularReferenceTracker.Clear()
+    ' The tracker is cleared before each linked modifier, as in GetModifiers, so each one
+    ' starts its own circular-reference count.
     Dim bag = New ConcurrentBag(Of AccessorialItem)
     For Each linked In linkedModifiers
+      SyncLock circularReferenceLock
+        circularReferenceTracker.Clear()
+      End SyncLock
       Dim modifierItem = GetItem(connection, linked.ID, False)
       If bag.Any(Function(ai) (ai IsNot Nothing) AndAlso (ai.ID = modifierItem.ID)) Then Continue For
       ' Links without an ID are dropped, so every returned item carries a LinkID.
@@ -658,6 +665,7 @@ Partial Public Class Modifiers
           command.Parameters.Add(data)
         End If
         command.ExecuteNonQuery()
+        RemoveCachedZoneLookupTable(id)
       End Using
     End Using
   End Sub
@@ -675,6 +683,7 @@ Partial Public Class Modifiers
           command.Parameters.Add(data)
         End If
         command.ExecuteNonQuery()
+        RemoveCachedZoneLookupTable(id)
       End Using
     End Using
   End Sub
@@ -685,6 +694,7 @@ Partial Public Class Modifiers
       Using command As New SQLiteCommand("UPDATE ZoneLookupTables Set Archived = 1, ClientChanged = 1 WHERE ID = @ID", connection)
         command.Parameters.AddWithValue("@ID", itemID)
         command.ExecuteNonQuery()
+        RemoveCachedZoneLookupTable(itemID)
       End Using
     End Using
   End Sub
