@@ -327,17 +327,23 @@ Public Class Payments
     Public Shared Function GetExcessivePaymentCount(ByRef connection As SQLiteConnection, ByVal customerID As Guid) As Integer
         If customerID <> Guid.Empty Then
             ' The WHERE test on Invoices.CustomerID drops the rows the LEFT JOIN would keep,
-            ' so only payments on an invoice of this same customer are counted. Payment
-            ' amounts are not compared with invoice totals.
+            ' so only payments on an invoice of this same customer are considered. Each one
+            ' is counted only when IsExcessivePayment reports it as excessive.
             Using command As New SQLiteCommand("
-                    SELECT COUNT(*) FROM Payments 
+                    SELECT Payments.ID FROM Payments 
                     LEFT JOIN Invoices ON Invoices.ID = Payments.InvoiceID 
                     WHERE Payments.CustomerID = @CustomerID 
                     AND Invoices.CustomerID = @CustomerID 
                     AND (Payments.Archived = 0 OR Payments.Archived IS NULL)
                     AND (Invoices.Archived = 0 OR Invoices.Archived IS NULL)", connection)
                 command.Parameters.AddWithValue("@CustomerID", customerID)
-                Return CInt(command.ExecuteScalar())
+                Dim count As Integer = 0
+                Using reader As SQLiteDataReader = command.ExecuteReader()
+                    While reader.Read()
+                        If IsExcessivePayment(connection, reader.GetGuidOrDefault(0)) Then count += 1
+                    End While
+                End Using
+                Return count
             End Using
         Else
             Return 0
@@ -498,6 +504,7 @@ Public Class Payments
         If invoiceId <> Guid.Empty Then
             Dim invoicePayments As List(Of Payment) = GetPayments(connection, invoiceId)
             Dim currentPayment As Payment = invoicePayments.FirstOrDefault(Function(x) x.ID = paymentID)
+            If currentPayment Is Nothing Then Return False
 
             Dim invoiceTotalAmount As Decimal = Invoices.GetTotalAmount(connection, invoiceId)
             ' With a single payment the test is strictly greater than. Against an invoice of
