@@ -623,8 +623,8 @@ Public Class PriceSets
     End Function
 
     ''' <summary>
-    ''' Customers.PriceSets is a comma-separated list of custom numbers. The old entry is kept and
-    ''' the new one appended. For example, "3,7" with old 7 and new 12 becomes "3,7,12".
+    ''' Customers.PriceSets is a comma-separated list of custom numbers. The old entry is replaced
+    ''' by the new one. For example, "3,7" with old 7 and new 12 becomes "3,12".
     ''' </summary>
     Public Sub UpdateAutoNumberIDForAllCustomers(oldAutoNumberID As Integer, newAutoNumberID As Integer)
         ' Renumbering customers needs EditCustomers, not EditPriceLists.
@@ -649,7 +649,7 @@ Public Class PriceSets
                                 If autoNumberText = old Then
                                     ' Exit For adds each customer once, which keeps Dictionary.Add
                                     ' from hitting a duplicate key.
-                                    updateCustomers.Add(reader.GetGuid("ID"), priceListsText)
+                                    updateCustomers.Add(reader.GetGuid("ID"), String.Join(",", priceListsArray.Select(Function(x) If(x = old, new2, x))))
                                     Exit For
                                 End If
                             Next
@@ -665,7 +665,7 @@ Public Class PriceSets
                     command.Parameters.Add("@ID", Data.DbType.Guid)
                     For Each update As KeyValuePair(Of Guid, String) In updateCustomers
                         command.Parameters("@ID").Value = update.Key
-                        command.Parameters("@PriceSets").Value = update.Value + "," + new2
+                        command.Parameters("@PriceSets").Value = update.Value
                         command.ExecuteNonQuery()
                     Next
                     transaction.Commit()
