@@ -542,10 +542,10 @@ Public Class Routes
                 command.Parameters.AddWithValue("@ID", itemID)
                 command.ExecuteNonQuery()
 
-                ' This reuses the same command and its @ID. Every RouteItems row of the route,
-                ' including occupied zones, goes to ArchiveRouteStop. Each of those calls opens
+                ' This reuses the same command and its @ID. Every RouteItems and RouteStops row of
+                ' the route, including occupied zones, goes to ArchiveRouteStop. Each of those calls opens
                 ' its own connection and transaction, outside the update to the route row above.
-                command.CommandText = "SELECT ID FROM RouteItems WHERE RouteID = @ID"
+                command.CommandText = "SELECT ID FROM RouteItems WHERE RouteID = @ID UNION SELECT ID FROM RouteStops WHERE RouteID = @ID"
 
                 Dim routeItemID As Guid
 
