@@ -469,6 +469,8 @@ CREATE TABLE IF NOT EXISTS RouteItems (
     ZoneID GUID,
     ZoneStartTime DATE,
     ZoneEndTime DATE,
+    LastModified DATE,
+    LastModifiedBy GUID,
     Archived BOOLEAN,
     SyncVersion BIGINT,
     ClientChanged BOOLEAN
@@ -505,6 +507,8 @@ CREATE TABLE IF NOT EXISTS RouteStops (
     CustomerID GUID,
     PickupLocationID GUID,
     DeliveryLocationID GUID,
+    LastModified DATE,
+    LastModifiedBy GUID,
     Archived BOOLEAN,
     SyncVersion BIGINT,
     ClientChanged BOOLEAN

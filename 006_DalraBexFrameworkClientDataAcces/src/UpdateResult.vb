@@ -26,7 +26,7 @@ Public Class UpdateResult
         Using conn = Connection.GetConnection()
             ' Table names cannot be bound as parameters, so the name is quoted and embedded
             ' quotes are doubled. Nothing becomes an empty identifier.
-            Using command As New SQLiteCommand("SELECT LastModifiedBy, SyncVersion FROM """ & If(table, "").Replace("""", """""") & """ WHERE ID = @ID", conn)
+            Using command As New SQLiteCommand("SELECT LastModifiedBy, LastModified, SyncVersion FROM """ & If(table, "").Replace("""", """""") & """ WHERE ID = @ID", conn)
                 command.Parameters.AddWithValue("@ID", id)
 
                 Using reader As SQLiteDataReader = command.ExecuteReader
@@ -50,7 +50,7 @@ Public Class UpdateResult
                                         Using reader2 As SQLiteDataReader = command2.ExecuteReader
                                             If reader2.Read Then
                                                 result.LastModifiedBy = reader2.GetStringOrDefault("FullName")
-                                                result.LastModified = reader2.GetDateTimeOrDefault("LastModified")
+                                                result.LastModified = reader.GetDateTimeOrDefault("LastModified")
 
                                                 ' An unset date stays DateTime.MinValue, and
                                                 ' ToString prints it as is.
