@@ -220,7 +220,7 @@ Partial Public Class Users
                             ' The picture is stored as PNG bytes. A Nothing picture is written
                             ' as NULL.
                             item.Picture.Save(stream, Imaging.ImageFormat.Png)
-                            pictureParameter.Value = stream.GetBuffer
+                            pictureParameter.Value = stream.ToArray()
                         End Using
                     End If
                     command.Parameters.Add(pictureParameter)
@@ -331,7 +331,7 @@ Partial Public Class Users
                     Else
                         Using stream As New IO.MemoryStream
                             item.Picture.Save(stream, Imaging.ImageFormat.Png)
-                            pictureParameter.Value = stream.GetBuffer
+                            pictureParameter.Value = stream.ToArray()
                         End Using
                     End If
                     command.Parameters.Add(pictureParameter)

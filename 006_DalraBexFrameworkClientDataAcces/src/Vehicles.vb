@@ -238,7 +238,7 @@ Public Class Vehicles
                     Else
                         Using stream As New MemoryStream
                             item.Picture.Save(stream, Imaging.ImageFormat.Png)
-                            PictureParam.Value = stream.GetBuffer
+                            PictureParam.Value = stream.ToArray()
                         End Using
                     End If
                     command.Parameters.Add(PictureParam)
@@ -369,7 +369,7 @@ Public Class Vehicles
                     Else
                         Using stream As New MemoryStream
                             item.Picture.Save(stream, Imaging.ImageFormat.Png)
-                            PictureParam.Value = stream.GetBuffer
+                            PictureParam.Value = stream.ToArray()
                         End Using
                     End If
                     command.Parameters.Add(PictureParam)
