@@ -120,6 +120,15 @@ Public Class DataClassTests
         Assert.Equal(modifier.ID, Assert.Single(stored.SelectedModifiers).ID)
         Assert.Equal(45, stored.Schedule.DueDateOffset.InMinutes)
         Assert.Equal(12.5, stored.GetPrice(fromZone, toZone, PriceSet.DataProviders.SQLite, Connection.ConnectionString))
+
+        ' A customer's link to the old number moves to the new one.
+        Dim customerID As Guid = Guid.NewGuid
+        Execute("INSERT INTO Customers (ID, PriceSets, Archived) VALUES (@p0, '3,7', 0)", customerID)
+        access.UpdateAutoNumberIDForAllCustomers(7, 12)
+        Using cn As SQLiteConnection = Connection.GetConnection(), command As New SQLiteCommand("SELECT PriceSets FROM Customers WHERE ID = @ID", cn)
+            command.Parameters.AddWithValue("@ID", customerID)
+            Assert.Equal("3,12", command.ExecuteScalar())
+        End Using
     End Sub
 
     <Fact>

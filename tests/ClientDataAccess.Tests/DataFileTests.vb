@@ -16,6 +16,8 @@ Public Class DataFileTests
         LocalSettings.SaveSetting("EnableSmoothScrolling", "False")
         Assert.False(Settings.EnableSmoothScrolling)
         Assert.Equal("False", LocalSettings.LoadSettingFromDatabase("EnableSmoothScrolling"))
+        LocalSettings.SaveSetting("enableSmoothScrolling", "True")
+        Assert.Equal("True", LocalSettings.LoadSettingFromDatabase("EnableSmoothScrolling"))
 
         LocalSettings.SaveSettingForLogin("LastUserName", "jsmith")
         Assert.Equal("jsmith", LocalSettings.LoadSettingForLogin("LastUserName"))
@@ -25,6 +27,8 @@ Public Class DataFileTests
                 Guid.NewGuid, "ArchiveDate", "2024-03-01")
         CompanySettings.SaveSetting("MappingService", "Google")
         Assert.Equal("Google", CompanySettings.LoadSetting("MappingService"))
+        CompanySettings.SaveSetting("mappingService", "Bing")
+        Assert.Equal("Bing", CompanySettings.LoadSetting("MappingService"))
         Assert.Equal(New Date(2024, 3, 1), DataFileMaintenance.CompanyArchiveDate)
     End Sub
 

@@ -142,6 +142,9 @@ Public Class UsersInvoicesRoutesTests
         Assert.Equal(1L, paid.InvoiceNumber)
         Assert.True(paid.Locked)
         Assert.Equal(2L, Assert.Single(access.GetInvoices(customerID, Invoices.InvoicePaidType.UnpaidOnly)).InvoiceNumber)
+        ' An invoice with no Paid value is unpaid.
+        Execute("UPDATE Invoices SET Paid = NULL WHERE InvoiceNumber = 2")
+        Assert.Equal(2L, Assert.Single(access.GetInvoices(customerID, Invoices.InvoicePaidType.UnpaidOnly)).InvoiceNumber)
         Assert.Equal("1", access.FindInvoiceContainingOrder(orderID))
     End Sub
 
@@ -185,6 +188,7 @@ Public Class UsersInvoicesRoutesTests
         Assert.Equal("Docks", Assert.Single(stored.OccupiedZones).Name)
         access.ArchiveRoute(route.ID)
         Assert.Empty(access.LoadRoutes())
+        Assert.True(CBool(Assert.Single(Rows("SELECT Archived FROM RouteStops WHERE RouteID = @p0", route.ID))(0)))
     End Sub
 
     <Fact>
@@ -389,6 +393,10 @@ Public Class UsersInvoicesRoutesTests
         Assert.Equal(Payment.Types.OverPayment, Payments.EvaluateType(second.ID))
         Assert.Equal(second.ID, Assert.Single(Payments.GetExcessivePaymentsDataSet(customerID).Tables(0).Rows.Cast(Of DataRow))("ID"))
         Assert.Equal(-4.5D, New Customers().GetCurrentBalance(customerID))
+        ' An invoice paid exactly leaves no credit.
+        Dim exact As Guid = Guid.NewGuid
+        NewPayment(exact, NewInvoice(exact, NewOrder(12D)).ID, 12D)
+        Assert.False(Payments.IsCreditAvailable(exact))
     End Sub
 
 End Class

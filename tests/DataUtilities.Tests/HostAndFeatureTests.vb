@@ -20,7 +20,10 @@ Public Class HostAndFeatureTests
         LocalDataFile.Create()
         Dim host As Host.IDataUtilities = New TestHost
         Call New HostInterface().Initialize(host)
+        ' A string that differs from the one before only in letter case replaces it.
+        Properties.LocalDataConnectionString = Connection.ConnectionString.ToUpperInvariant()
         Properties.LocalDataConnectionString = Connection.ConnectionString
+        Assert.Equal(Connection.ConnectionString, Properties.LocalDataConnectionString)
 
         Dim gateway As New Gateway(Gateway.Types.AuthorizeNet, Environments.Server)
         PaymentProcessorUtilities.SaveFieldValue(gateway, Gateway.Fields.MerchantLogin, "merchant-7")

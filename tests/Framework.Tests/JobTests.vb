@@ -43,6 +43,9 @@ Public Class JobTests
             Assert.Equal(73.64, trip.GetOrderTotal(Order.BasePriceTypes.ZoneToZone, True, PriceSet.DataProviders.SQLite, data.ConnectionString, False))
             Assert.Equal(28.89, trip.GetAccessorialTotal(True, False))
             Assert.Equal(27.35, trip.GetAccessorialTotal(False, False))
+            Dim copy As New Order
+            trip.CopyTo(copy)
+            Assert.Equal(23.0, copy.Weight)
         End Using
         Dim adjusted As New Order With {.Customer = New Customer With {.Adjustment = 10}, .CustomerAdjustmentPercentage = -10D}
         Assert.Equal(-5.0, adjusted.GetCustomerAdjustmentAmount(50))
@@ -152,6 +155,7 @@ Public Class JobTests
         Assert.Equal({DayOfWeek.Sunday, DayOfWeek.Saturday}, Culture.GetWeekend(New CultureInfo("en-US")))
         Assert.Equal({DayOfWeek.Friday, DayOfWeek.Saturday}, Culture.GetWeekend(New CultureInfo("ar-SA")))
         Assert.Equal({DayOfWeek.Monday, DayOfWeek.Tuesday, DayOfWeek.Wednesday, DayOfWeek.Thursday, DayOfWeek.Friday, DayOfWeek.Saturday}, Culture.GetWorkweek(New CultureInfo("de-DE")))
+        Assert.Equal({DayOfWeek.Monday, DayOfWeek.Tuesday, DayOfWeek.Wednesday, DayOfWeek.Thursday, DayOfWeek.Friday}, Culture.GetWorkweek(CultureInfo.InvariantCulture))
         Assert.True(Culture.IsWeekend(New Date(2024, 1, 6)))
         Assert.False(Culture.IsWeekend(New Date(2024, 1, 5)))
     End Sub
@@ -302,6 +306,7 @@ Public Class JobTests
         Assert.Equal(12, "12".ToInt(7))
         Assert.Equal(7, "x".ToInt(7))
         Assert.Equal(9L, "abc".ToLng(9))
+        Assert.Equal(9L, "".ToLng(9))
         Assert.Equal(1.5D, "1.5".ToDec())
         Assert.True(" TRUE ".ToBool(False))
         Assert.Equal(New Date(2024, 3, 5), "2024-03-05".ToDateTime())
@@ -313,6 +318,7 @@ Public Class JobTests
         Assert.True("Hello".Contains("ELL", StringComparison.OrdinalIgnoreCase))
         Assert.True("abc123".IsMatch("[a-z]+\d+", True))
         Assert.False("abc123!".IsMatch("[a-z]+\d+", True))
+        Assert.False("ab".IsMatch("a|b", True))
         Assert.Equal(DayOfWeek.Friday, "Friday".ToEnum(Of DayOfWeek)())
         Assert.Equal("secret12", "secret12".ToSecureString().ToPlainTextString())
         Assert.Equal("●●●●●●12", "secret12".ToSecureString().ToMaskedString(2))

@@ -40,6 +40,8 @@ Public Class RuleTests
         Dim trip As New Order With {.PriceSet = prices, .Mileage = 12.3, .Customer = New Customer With {.Adjustment = 10}}
         Using data As New PriceData()
             Assert.Equal(21.45, trip.GetBasePrice(Order.BasePriceTypes.ZoneToZone, True, PriceSet.DataProviders.SQLite, data.ConnectionString, False))
+            prices.Commissionable = 50
+            Assert.Equal(10.73, trip.GetBasePrice(Order.BasePriceTypes.ZoneToZone, True, PriceSet.DataProviders.SQLite, data.ConnectionString, False, True))
             perMile.Multiplier = AccessorialItem.InputField.BasePrice
             Assert.Throws(Of PriceCalculationException)(Function() trip.GetBasePrice(Order.BasePriceTypes.Mileage, False, PriceSet.DataProviders.SQLite, data.ConnectionString, False))
         End Using
@@ -97,6 +99,23 @@ Public Class RuleTests
     End Sub
 
     ''' <summary>
+    ''' Clipboard tiers and polygon points are written with a dot; a comma culture reads them back
+    ''' as written.
+    ''' </summary>
+    <Fact>
+    Public Sub NumbersWrittenWithADot_UnderACommaCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim tier As AccessorialItem.Tier = AccessorialItem.Tier.Parse("[0.5,10),2.5")
+            Assert.True(tier.Equals(AccessorialItem.Tier.ParseClipboard(tier.ToClipboardString())))
+            Assert.Equal({1.5, 2.0}, New Zone With {.PolygonPoints = "1.5,2|3,4"}.PolygonPointsList(0))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A tier's end bound set from its text keeps the start's kind and takes its own from the bracket.
     ''' </summary>
     <Fact>
@@ -133,6 +152,11 @@ Public Class RuleTests
             .StartRange = New Date(2024, 1, 1), .UseDateRange = True, .EndRange = New Date(2024, 1, 6)}
         Assert.Equal({New Date(2024, 1, 3), New Date(2024, 1, 5)}, daily.NextOccurence(New Date(2024, 1, 1), 5, True).Select(Function(x) x.InstanceDate))
         Assert.Equal("Occurs every 2 days effective 1/1/2024 through 1/6/2024 (Expired on 1/6/2024)", daily.ToString())
+        ' Asked after the day's pickup time, the following days still come.
+        Dim pickedUp As New Schedule With {.TimeZoneDataString = TimeZoneInfo.Utc.ToSerializedString, .RecurrencePattern = RecurrencePatternType.Daily, .Frequency = 1,
+            .StartRange = New Date(2024, 1, 1), .UsePickupTime = True, .PickupTime = New TimeSpan(0, 30, 0)}
+        Assert.Equal({New Date(2024, 1, 2), New Date(2024, 1, 3)}, pickedUp.NextOccurence(New Date(2024, 1, 1, 15, 0, 0), 2, True).Select(Function(x) x.InstanceDate))
+        Assert.EndsWith("picked up by 12:30 AM", pickedUp.ToString())
     End Sub
 
     ''' <summary>
@@ -190,6 +214,7 @@ Public Class RuleTests
         Assert.Equal(7, "3000000000".ToInt(7))
         Assert.Throws(Of ArgumentException)(Function() "friday".ToEnum(Of DayOfWeek)())
         Assert.Equal(New Date(2024, 1, 1, 9, 0, 0), "2024-01-01 14:00".ToDateTimeAdjusted(TimeZoneInfo.CreateCustomTimeZone("UTC-5", New TimeSpan(-5, 0, 0), "UTC-5", "UTC-5")))
+        Assert.Equal(New Date(2024, 1, 1, 9, 0, 0), "2024-01-01T14:00:00Z".ToDateTimeAdjusted(TimeZoneInfo.CreateCustomTimeZone("UTC-5", New TimeSpan(-5, 0, 0), "UTC-5", "UTC-5")))
     End Sub
 
 End Class
