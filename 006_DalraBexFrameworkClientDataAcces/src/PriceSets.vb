@@ -632,8 +632,8 @@ Public Class PriceSets
             Exit Sub
         End If
 
-        Dim old As String = oldAutoNumberID.ToString()
-        Dim new2 As String = newAutoNumberID.ToString()
+        Dim oldText As String = oldAutoNumberID.ToString()
+        Dim newText As String = newAutoNumberID.ToString()
         'go through the customers creating a custom string that'll be updated on the customer
         Dim updateCustomers As New Dictionary(Of Guid, String) 'parse all the customers and build the pricesets string for each.
         Using connection As SQLiteConnection = GetConnection()
@@ -646,10 +646,10 @@ Public Class PriceSets
                             For Each autoNumberText As String In priceListsArray
                                 ' Entries are compared exactly as split, with no trimming. In "3,
                                 ' 7", the second entry is " 7" and does not match "7".
-                                If autoNumberText = old Then
+                                If autoNumberText = oldText Then
                                     ' Exit For adds each customer once, which keeps Dictionary.Add
                                     ' from hitting a duplicate key.
-                                    updateCustomers.Add(reader.GetGuid("ID"), String.Join(",", priceListsArray.Select(Function(x) If(x = old, new2, x))))
+                                    updateCustomers.Add(reader.GetGuid("ID"), String.Join(",", priceListsArray.Select(Function(x) If(x = oldText, newText, x))))
                                     Exit For
                                 End If
                             Next
