@@ -900,16 +900,16 @@ Public Class Schedule
         End If
         If UseDueByTime Then
             Dim deliverHour As Integer = DueByTime.Hours
-            Dim ampm1 = "AM"
+            Dim deliverAmpm = "AM"
             If deliverHour > 11 Then
-                ampm1 = "PM"
+                deliverAmpm = "PM"
             End If
             If deliverHour > 12 Then
                 deliverHour -= 12
             End If
             If deliverHour = 0 Then deliverHour = 12
             ' time is reused, so pickupString must be built before this line overwrites it.
-            time = String.Format("{0:D}:{1:0#} {2}", deliverHour, DueByTime.Minutes, ampm1)
+            time = String.Format("{0:D}:{1:0#} {2}", deliverHour, DueByTime.Minutes, deliverAmpm)
         End If
 
         deliverString = ""
