@@ -327,13 +327,10 @@ Partial Public Class Modifiers
         Using reader = command.ExecuteReader
           Dim id As Guid
           While reader.Read
-            SyncLock circularReferenceLock
-              ' Cleared per row so each top-level modifier starts its own circular-reference
-              ' count.
-              circularReferenceTracker.Clear()
-            End SyncLock
             id = reader.GetGuidOrDefault("ID")
             If id <> Nothing Then
+              ' GetItem(id) resets the circular-reference tracker, so each top-level modifier
+              ' starts its own count.
               items.Add(GetItem(id))
             End If
           End While
