@@ -48,6 +48,7 @@ namespace DalraBex.DataUtilities
             DeflateStream ds1 = new DeflateStream(ms, CompressionMode.Decompress);
 
             BinaryFormatter bf = new BinaryFormatter();
+            bf.Binder = new DalraBex.Framework.KnownTypesBinder();
 
             // Deserialize the DataSet
             ds = (DataSet)bf.Deserialize(ds1);

@@ -30,7 +30,7 @@ Public Module DataSetCompression
 
 		Using ms As New MemoryStream(bytDs)
 			Using cm As New DeflateStream(ms, CompressionMode.Decompress)
-				Dim bf As New BinaryFormatter
+				Dim bf As New BinaryFormatter With {.Binder = New Framework.KnownTypesBinder}
 
 				ds = DirectCast(bf.Deserialize(cm, Nothing), DataSet)
 				cm.Close()

@@ -7,7 +7,7 @@ Public Module DataReaderExtensions
 
 #Region " Variables "
 
-  Private ReadOnly s_binaryFormatter As BinaryFormatter = New BinaryFormatter() With {.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple}
+  Private ReadOnly s_binaryFormatter As BinaryFormatter = New BinaryFormatter() With {.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple, .Binder = New DalraBex.Framework.KnownTypesBinder}
 
 #End Region
 

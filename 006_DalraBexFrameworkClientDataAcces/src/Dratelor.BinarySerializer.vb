@@ -11,7 +11,7 @@ Namespace Global.Dratelor.BinarySerializer
     Public Module Serialization
 
         Private Function CreateFormatter() As BinaryFormatter
-            Return New BinaryFormatter() With {.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple}
+            Return New BinaryFormatter() With {.AssemblyFormat = Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple, .Binder = New DalraBex.Framework.KnownTypesBinder}
         End Function
 
         ''' <summary>

@@ -32,6 +32,13 @@ Public Class HelperTests
         ds.Tables(0).Rows.Add("TRK-1")
         Dim restored As DataSet = DataSetCompression.DecompressDataSet(DataSetCompression.CompressDataSet(ds))
         Assert.Equal("TRK-1", restored.Tables("Orders").Rows(0)("Tracking"))
+        ' Compressed data of a type outside a data set is not built.
+        Using packed As New IO.MemoryStream
+            Using deflate As New IO.Compression.DeflateStream(packed, IO.Compression.CompressionMode.Compress)
+                Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(deflate, New Uri("http://localhost/"))
+            End Using
+            Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() DataSetCompression.DecompressDataSet(packed.ToArray))
+        End Using
 
         Using list As New ScrollProbe
             Dim scrolled As Integer = 0
