@@ -681,7 +681,7 @@ Public Class Branches
     Public Shared Function IsAssignedToBranch(recordType As Branch.RecordType, recordID As Guid) As Boolean
         If Not IsInitialized Then Return True
         If recordType = Branch.RecordType.None OrElse recordID = Nothing Then Return False
-        Return BranchRecordCache(recordType).Contains(recordID)
+        Return UnifiedRecordCache(recordType).Contains(recordID)
     End Function
 
     Public Shared Function IsAssignedToBranch(recordType As Branch.RecordType, recordID As Guid, branchID As Guid) As Boolean
@@ -907,9 +907,8 @@ Public Class Branches
     End Function
 
     ''' <summary>
-    ''' Unlike the DataSet overload, this checks each active branch's cache separately. A record is
-    ''' removed when any cached active branch lacks it, so it survives only if every such branch
-    ''' holds it.
+    ''' Like the DataSet overload, a record survives when any active branch holds it, so it is
+    ''' removed only when the unified cache lacks it.
     ''' </summary>
     Public Shared Sub RemoveInvalidRecords(Of T As IBranchable)(recordType As Branch.RecordType, ByRef list As List(Of T))
         If list Is Nothing OrElse recordType = Branch.RecordType.None Then Exit Sub 'No filtering used.
@@ -917,7 +916,7 @@ Public Class Branches
         If IsInitialized AndAlso IsGlobalBranchActive <> True Then
             For Each activeBranch In ActiveBranches
                 If BranchRecordCache(recordType).ContainsKey(activeBranch.ID) Then
-                    Dim branchCache As HashSet(Of Guid) = BranchRecordCache(recordType)(activeBranch.ID)
+                    Dim branchCache As HashSet(Of Guid) = GetUnifiedRecordCache(recordType)
                     For Each rec In list
                         If rec Is Nothing Then Continue For
                         If Not branchCache.Contains(rec.ID) Then

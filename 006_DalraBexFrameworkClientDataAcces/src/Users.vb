@@ -631,9 +631,8 @@ Partial Public Class Users
                 command.Parameters.AddWithValue("@ID", userID)
                 Dim userPicture As Object = command.ExecuteScalar()
                 If TypeOf userPicture Is Byte() Then
-                    Using ms As New System.IO.MemoryStream(CType(userPicture, Byte()))
-                        Return New Bitmap(ms)
-                    End Using
+                    ' The stream stays open for the bitmap's life, as Bitmap requires.
+                    Return New Bitmap(New System.IO.MemoryStream(CType(userPicture, Byte())))
                 End If
             End Using
         End Using
@@ -756,8 +755,9 @@ Partial Public Class Users
                             logIn = logIn.ToLocalTime
                             logOut = logOut.ToLocalTime
 
-                            If startDate > logIn Then logIn = startDate
-                            If endDate < logOut Then logOut = endDate
+                            ' The range is held in UTC for the queries, so it is compared in local time.
+                            If startDate.ToLocalTime > logIn Then logIn = startDate.ToLocalTime
+                            If endDate.ToLocalTime < logOut Then logOut = endDate.ToLocalTime
                             ' Each session is rounded to two decimals on its own before it is
                             ' added. Example: a 1 h 20 min session is 1.3333 hours and counts
                             ' as 1.33, so three of them total 3.99. Both ToString("N2") and
@@ -765,13 +765,12 @@ Partial Public Class Users
                             ' separators that appear at 1000 hours and up parse back the same
                             ' way.
                             returnValue.DispatcherTime += Convert.ToDecimal((logOut - logIn).TotalHours.ToString("N2"))
-                            ' This is reassigned, not added, on every session. It prices all
-                            ' DispatcherTime gathered so far, including hours added by the
-                            ' order passes above. Example: 1.5 order hours plus 2.25 session
-                            ' hours at a rate of 20 gives 75.
-                            returnValue.DispatcherTimeTotal = returnValue.DispatcherTime * user.DispatcherHourlyRate
                         Loop
                     End Using
+                    ' This prices all DispatcherTime, including hours added by the order passes
+                    ' above, also when there is no session. Example: 1.5 order hours plus 2.25
+                    ' session hours at a rate of 20 gives 75.
+                    returnValue.DispatcherTimeTotal = returnValue.DispatcherTime * user.DispatcherHourlyRate
                     returnValue.DispatcherTotal += returnValue.DispatcherTimeTotal
                     returnValue.GrandTotal += returnValue.DispatcherTimeTotal
                 End If
@@ -796,19 +795,19 @@ Partial Public Class Users
                             Dim sessionEndMileage As Double = Data.GetDoubleOrDefault("EndMileage")
                             'Warn the user if the payroll gets calculated against part of a session.
                             'Also redefine start and end to ensure no more than the day requested is calculated
-                            If startDate > logIn Then
+                            If startDate.ToLocalTime > logIn Then
                                 invalidSession = New UserSession() With {.UserID = user.ID, .LogInTime = logIn, .LogOutTime = logOut,
                                                                          .StartMileage = sessionStartMileage, .EndMileage = sessionEndMileage}
                                 returnValue.SessionCalculationWarnings.Add(invalidSession)
                             End If
-                            If endDate < logOut Then
+                            If endDate.ToLocalTime < logOut Then
                                 invalidSession = New UserSession() With {.UserID = user.ID, .LogInTime = logIn, .LogOutTime = logOut,
                                                                          .StartMileage = sessionStartMileage, .EndMileage = sessionEndMileage}
                                 returnValue.SessionCalculationWarnings.Add(invalidSession)
                             End If
 
-                            If startDate > logIn Then logIn = startDate
-                            If endDate < logOut Then logOut = endDate
+                            If startDate.ToLocalTime > logIn Then logIn = startDate.ToLocalTime
+                            If endDate.ToLocalTime < logOut Then logOut = endDate.ToLocalTime
 
                             ' Driver sessions are read before the order passes below. This
                             ' line assigns DriverTimeTotal from hours only, and the order
@@ -1094,11 +1093,11 @@ Partial Public Class Users
                     Do While reader.Read
                         session.ID = reader.GetGuid("ID")
                         session.EndMileage = reader.GetIntegerOrDefault("EndMileage")
-                        session.LastModified = reader.GetDateTimeOrDefault("LastModified")
+                        session.LastModified = reader.GetDateTimeOrDefault("LastModified").ToLocalTime
                         session.LastModifiedBy = reader.GetGuidOrDefault("LastModifiedBy")
-                        session.LogInTime = reader.GetDateTimeOrDefault("LogIn")
+                        session.LogInTime = reader.GetDateTimeOrDefault("LogIn").ToLocalTime
                         session.LogInType = reader.GetIntegerOrDefault("LogInType")
-                        session.LogOutTime = reader.GetDateTimeOrDefault("LogOut")
+                        session.LogOutTime = reader.GetDateTimeOrDefault("LogOut").ToLocalTime
                         session.StartMileage = reader.GetIntegerOrDefault("StartMileage")
                         session.SyncVersion = reader.GetLongOrDefault("SyncVersion")
                         session.UserID = reader.GetGuidOrDefault("UserID")

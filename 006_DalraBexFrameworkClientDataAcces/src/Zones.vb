@@ -413,9 +413,10 @@ Partial Public Class Zones
                         -180 <= tempY AndAlso tempY <= 180 _
                         AndAlso (tempX <> 0.0 OrElse tempY <> 0.0) Then
 
-                        ' Rounds to six decimal places, e.g. 51.50735123 becomes 51.507351.
-                        tempX = Double.Parse(tempX.ToString("#.######"))
-                        tempY = Double.Parse(tempY.ToString("#.######"))
+                        ' Rounds to six decimal places, e.g. 51.50735123 becomes 51.507351, and 0
+                        ' stays 0.
+                        tempX = Double.Parse(tempX.ToString("0.######"))
+                        tempY = Double.Parse(tempY.ToString("0.######"))
 
                         ' Zones are in name order, so where polygons overlap, the first zone by
                         ' name that contains the point wins.

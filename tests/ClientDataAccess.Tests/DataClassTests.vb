@@ -88,11 +88,13 @@ Public Class DataClassTests
         Dim square As Zone = NewZone("A Square", "", "", "10,10|10,20|20,20|20,10")
         Dim postal As Zone = NewZone("B Postal", "12345,67890", "", "")
         Dim city As Zone = NewZone("C City", "", "Springfield", "")
+        Dim equator As Zone = NewZone("D Equator", "", "", "-5,30|-5,40|5,40|5,30")
         Dim access As New Zones
 
         Assert.Equal(square.ID, access.GetBestZone("15,15", "67890", "Springfield", Guid.Empty))
         Assert.Equal(postal.ID, access.GetBestZone("0,0", "67890", "Springfield", Guid.Empty))
         Assert.Equal(city.ID, access.GetBestZone(New Destination With {.PostalCode = "55555", .City = "Springfield"}, Guid.Empty))
+        Assert.Equal(equator.ID, access.GetBestZone("0,35", "", "", Guid.Empty))
     End Sub
 
     <Fact>

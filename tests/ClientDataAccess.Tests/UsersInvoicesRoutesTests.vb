@@ -85,6 +85,21 @@ Public Class UsersInvoicesRoutesTests
         Return result
     End Function
 
+    ''' <summary>
+    ''' Runs a test in New York time, as a user outside UTC would, and restores the zone after.
+    ''' </summary>
+    Private Shared Sub InNewYorkTime(test As Action)
+        Dim zone As String = Environment.GetEnvironmentVariable("TZ")
+        Environment.SetEnvironmentVariable("TZ", "America/New_York")
+        TimeZoneInfo.ClearCachedData()
+        Try
+            test()
+        Finally
+            Environment.SetEnvironmentVariable("TZ", zone)
+            TimeZoneInfo.ClearCachedData()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DriverSessionAndDeliveredOrderMakeThePayroll()
         NewDataFileWithUser()
@@ -100,6 +115,33 @@ Public Class UsersInvoicesRoutesTests
         ' 2 hours at 10, one order at 4 and 10 miles at 0.5.
         Assert.Equal(29D, pay.GrandTotal)
         Assert.Single(pay.DriverOrderDetails)
+    End Sub
+
+    ''' <summary>
+    ''' Outside UTC: a dispatcher's order hours are paid without a session, a driver's session just
+    ''' after local midnight counts its two hours, and a session read and saved keeps its times.
+    ''' </summary>
+    <Fact>
+    Public Sub PayAndSessionsKeepLocalTimesOutsideUtc()
+        InNewYorkTime(
+            Sub()
+                NewDataFileWithUser()
+                Dim access As New Users
+                Dim dispatcher As New User With {.ID = Guid.NewGuid, .FirstName = "Di", .LastName = "Spatch", .UserName = "di", .Password = "pa55",
+                                                 .IsDispatcher = True, .DispatcherHourlyRate = 20}
+                access.CreateItem(dispatcher)
+                Dim orderID As Guid = NewOrder(20D)
+                Execute("UPDATE Tracking SET DispatchedBy = @p0 WHERE ID = @p1", dispatcher.ID, orderID)
+                Execute("INSERT INTO OrdersUsersMiscCompensation (ID, OrderID, UserID, UserRole, Value, Type, Archived) VALUES (@p0, @p1, @p2, 1, 1.5, 2, 0)", Guid.NewGuid, orderID, dispatcher.ID)
+                Assert.Equal(30D, access.GetCompensation(dispatcher, Date.Today, Date.Today, True, False, False, Enumerations.Reports.OrderDateTypes.Submitted, New String() {}).DispatcherTimeTotal)
+
+                Dim driver As User = NewDriver()
+                Dim session As New UserSession With {.ID = Guid.NewGuid, .UserID = driver.ID, .LogInType = 2, .LogInTime = Date.Today.AddHours(1), .LogOutTime = Date.Today.AddHours(3), .LastModified = Now}
+                access.CreateItem(session)
+                Assert.Equal(2D, access.GetCompensation(driver, Date.Today, Date.Today, True, False, False, Enumerations.Reports.OrderDateTypes.Submitted, New String() {}).DriverTime)
+                access.UpdateSession(access.GetSession(session.ID))
+                Assert.Equal(session.LogInTime, access.GetSession(session.ID).LogInTime)
+            End Sub)
     End Sub
 
     <Fact>
@@ -186,6 +228,17 @@ Public Class UsersInvoicesRoutesTests
         Assert.Equal("Back door", routeStop.Comments)
         Assert.Equal(3, routeStop.Identifier)
         Assert.Equal("Docks", Assert.Single(stored.OccupiedZones).Name)
+        ' A stored object of a type outside the data's own is not built.
+        Using stream As New IO.MemoryStream
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(stream, New Uri("http://localhost/"))
+            Using cn As SQLiteConnection = Connection.GetConnection(), command As New SQLiteCommand("SELECT @p0", cn)
+                command.Parameters.AddWithValue("@p0", stream.ToArray)
+                Using reader As SQLiteDataReader = command.ExecuteReader
+                    reader.Read()
+                    Assert.Null(reader.GetDeserializedBlobOrDefault(Of Uri)(0))
+                End Using
+            End Using
+        End Using
         access.ArchiveRoute(route.ID)
         Assert.Empty(access.LoadRoutes())
         Assert.True(CBool(Assert.Single(Rows("SELECT Archived FROM RouteStops WHERE RouteID = @p0", route.ID))(0)))
@@ -232,25 +285,20 @@ Public Class UsersInvoicesRoutesTests
     <Fact>
     Public Sub UserDefinedDateIsReadBackAsEntered()
         ' The file keeps UTC; outside UTC a date read back without conversion would move.
-        Dim zone As String = Environment.GetEnvironmentVariable("TZ")
-        Environment.SetEnvironmentVariable("TZ", "America/New_York")
-        TimeZoneInfo.ClearCachedData()
-        Try
-            NewDataFileWithUser()
-            Dim access As New UserDefinedFields
-            access.SaveColumnSetup(UserDefinedField.RecordTypes.Tracking, New List(Of UserDefinedField) From {
-                New UserDefinedField With {.DatabaseColumnName = "DateTime1", .IsActive = True, .Label = "Collected"}})
-            Dim orderID As Guid = Guid.NewGuid
-            Dim fields As List(Of UserDefinedField) = access.GetItems(orderID, UserDefinedField.RecordTypes.Tracking, True)
-            fields(0).ValueAsDate = #1/5/2026 2:00:00 PM#
+        InNewYorkTime(
+            Sub()
+                NewDataFileWithUser()
+                Dim access As New UserDefinedFields
+                access.SaveColumnSetup(UserDefinedField.RecordTypes.Tracking, New List(Of UserDefinedField) From {
+                    New UserDefinedField With {.DatabaseColumnName = "DateTime1", .IsActive = True, .Label = "Collected"}})
+                Dim orderID As Guid = Guid.NewGuid
+                Dim fields As List(Of UserDefinedField) = access.GetItems(orderID, UserDefinedField.RecordTypes.Tracking, True)
+                fields(0).ValueAsDate = #1/5/2026 2:00:00 PM#
 
-            access.UpdateItem(orderID, UserDefinedField.RecordTypes.Tracking, fields)
+                access.UpdateItem(orderID, UserDefinedField.RecordTypes.Tracking, fields)
 
-            Assert.Equal(#1/5/2026 2:00:00 PM#, access.GetItems(orderID, UserDefinedField.RecordTypes.Tracking, True)(0).ValueAsDate)
-        Finally
-            Environment.SetEnvironmentVariable("TZ", zone)
-            TimeZoneInfo.ClearCachedData()
-        End Try
+                Assert.Equal(#1/5/2026 2:00:00 PM#, access.GetItems(orderID, UserDefinedField.RecordTypes.Tracking, True)(0).ValueAsDate)
+            End Sub)
     End Sub
 
     <Fact>
@@ -301,6 +349,7 @@ Public Class UsersInvoicesRoutesTests
         Try
             SwitchTo(userID, north.ID)
             Assert.Equal({first}, Branches.SelectAssignedRecordIDs(Branch.RecordType.CUSTOMERS, {first, second}))
+            Assert.True(Branches.IsAssignedToBranch(Branch.RecordType.CUSTOMERS, first))
 
             AssignCustomer(second, north)
             Using cn As SQLiteConnection = Connection.GetConnection()
@@ -312,6 +361,14 @@ Public Class UsersInvoicesRoutesTests
             Assert.Equal("North", assigned.Name)
             Assert.Equal(Branches.GetBranch(north.ID).LastModified, assigned.LastModified)
             Assert.Equal(Branch.Unclassified, Assert.Single(Branches.GetAssignedBranches(Branch.RecordType.CUSTOMERS, first)))
+
+            ' With both branches active, a record that either one holds stays in a list.
+            Dim third As Guid = Guid.NewGuid
+            AssignCustomer(third, south)
+            Branches.SwitchTo(userID, {north.ID, south.ID})
+            Dim customers As New List(Of Customer) From {New Customer With {.ID = second}, New Customer With {.ID = third}}
+            Branches.RemoveInvalidRecords(Branch.RecordType.CUSTOMERS, customers)
+            Assert.Equal(2, customers.Count)
         Finally
             Branches.SwitchTo(userID, {Branch.Global.ID})
         End Try
