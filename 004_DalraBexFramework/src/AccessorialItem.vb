@@ -1018,13 +1018,11 @@ Public Class AccessorialItem
                             Case Else
                                 If IsInRange Then
                                     If HasValueTiers Then
-                                        ' Tier values here are multiplied by BasePrice without the
-                                        ' division by 100 used for Value below, so a tier holds a
-                                        ' fraction. Tier 0.15 on a base price of 200 gives 30,
-                                        ' while Value 15 gives the same 30.
+                                        ' A tier holds a percent, like Value below: tier 15 on a
+                                        ' base price of 200 gives 30.
                                         Dim val As Decimal = GetFieldValue(Input)
                                         ' Assign amount according to tier table
-                                        cost = If(Tiers.FirstOrDefault(Function(x) x.FitsValue(val))?.Value, _Value.ToDecimal) * BasePrice.ToDecimal
+                                        cost = If(Tiers.FirstOrDefault(Function(x) x.FitsValue(val))?.Value, _Value.ToDecimal) / 100 * BasePrice.ToDecimal
                                     Else
                                         cost = Value.ToDecimal / 100 * BasePrice.ToDecimal
                                     End If

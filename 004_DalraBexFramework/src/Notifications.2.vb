@@ -1,6 +1,7 @@
 <Serializable()> _
 Public Class Notifications
 
+    <NonSerialized()> _
     Private _Message As Message
 
     Public Property Message() As Message

@@ -79,6 +79,11 @@ Public Class JobTests
         Assert.Equal(5.0, item.GetCost(False))
         item.Weight = 25
         Assert.Equal(1.0, item.GetCost(False))
+        ' On a percentage modifier a tier holds a percent, as Value does: 5 % of 200.
+        item.Calculation = AccessorialItem.CalculationTypes.TieredFlatOveragePercentage
+        item.BasePrice = 200
+        item.Weight = 12
+        Assert.Equal(10.0, item.GetCost(False))
         Dim clipboard As String = item.Tiers(0).ToClipboardString()
         Assert.Equal("[" & vbTab & "10" & vbTab & "20" & vbTab & ")" & vbTab & "5", clipboard)
         Assert.True(item.Tiers(0).Equals(AccessorialItem.Tier.ParseClipboard(clipboard)))
