@@ -170,7 +170,7 @@ Public Module LocalReportStorage
 				ElseIf True = .EndsWith("rptPriceQuote".ToLower()) Then
 					Return ReportType.PriceQuote
 				ElseIf True = .EndsWith("rptPriceSetDetails".ToLower()) Then
-					Return ReportType.PriceSetUsage
+					Return ReportType.PriceSetDetails
 				ElseIf True = .EndsWith("rptPriceSetUsage".ToLower()) Then
 					Return ReportType.PriceSetUsage
 				ElseIf True = .EndsWith("rptRouteOptimization".ToLower()) Then
@@ -364,9 +364,10 @@ Public Module LocalReportStorage
 	Public Sub AddOrUpdateReport(id As Guid, name As String, type As ReportType, version As Integer, contents As Byte(), lastModified As Date, Optional dbType As DBConnections = DBConnections.TemplateModifications)
 		Using connection As SQLite.SQLiteConnection = GetConnection(dbType)
 			Using cmd As SQLite.SQLiteCommand = connection.CreateCommand
-				' A zero count from the update leads to an insert under the same id. Note that the
-				' insert stamps the current time, not lastModified.
-				If (UpdateReport(connection, id, name, type, version, contents, lastModified) = 0) Then
+				' A zero count from the update leads to an insert under the same id when no row has
+				' it, so a denied edit of an existing report changes nothing. Note that the insert
+				' stamps the current time, not lastModified.
+				If (UpdateReport(connection, id, name, type, version, contents, lastModified) = 0) AndAlso GetReportData(id, dbType).ID = Nothing Then
 					AddReport(connection, id, name, type, version, contents)
 				End If
 			End Using

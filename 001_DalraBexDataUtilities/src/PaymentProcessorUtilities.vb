@@ -1234,7 +1234,7 @@ Namespace DalraBex.DataUtilities
             Dim objectCustomer As JObject = New JObject
 
             ' (create new square card)
-            Dim cardId As Boolean = False
+            Dim cardId As String = Nothing
             Try
                 If Not gateway.IsOAuthValid Then RequestOAuthRefresh(gateway)
                 If gateway.IsOAuthValid Then
@@ -1245,11 +1245,11 @@ Namespace DalraBex.DataUtilities
                     If newCustomerCardString?.Length > 0 Then
                         Select Case gateway.Type
                             Case Gateway.Types.Square
-                                '(parse response for returned customer id)
+                                '(parse response for returned card id)
                                 Dim jNewCustomer As JObject = JObject.Parse(newCustomerCardString)
-                                If jNewCustomer?("customer") IsNot Nothing Then
-                                    If jNewCustomer("customer")("id") IsNot Nothing Then
-                                        sqCustomerId = jNewCustomer("customer")("id").ToString
+                                If jNewCustomer?("card") IsNot Nothing Then
+                                    If jNewCustomer("card")("id") IsNot Nothing Then
+                                        cardId = jNewCustomer("card")("id").ToString
                                     End If
                                 End If
 
@@ -1262,7 +1262,7 @@ Namespace DalraBex.DataUtilities
             End Try
 
             ' (return result)
-            Return sqCustomerId
+            Return cardId
         End Function
 
         ''' <summary>

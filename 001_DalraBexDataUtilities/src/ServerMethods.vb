@@ -304,7 +304,7 @@ Public Module ServerMethods
             ' keeps its stored zone.
             If order.Pickup.Location.Zone.ID = Nothing AndAlso ClientDataAccess.CompanySettings.LoadSetting("ZoneRecommendationApplyToPricing") = "1" Then
                 Try
-                    order.Pickup.Location.Zone = zoneDataAccess.GetItem(zoneDataAccess.GetBestZone(order.Pickup.Location, order.PriceSet.ID))
+                    order.Pickup.Location.Zone = zoneDataAccess.GetItem(zoneDataAccess.GetBestZone(order.Pickup.Location, tracking.GetGuidOrDefault("PriceSet")))
                 Catch
                 End Try
             End If
@@ -323,7 +323,7 @@ Public Module ServerMethods
 
             If order.Delivery.Location.Zone.ID = Nothing AndAlso ClientDataAccess.CompanySettings.LoadSetting("ZoneRecommendationApplyToPricing") = "1" Then
                 Try
-                    Dim bestZoneID = zoneDataAccess.GetBestZone(order.Delivery.Location, order.PriceSet.ID)
+                    Dim bestZoneID = zoneDataAccess.GetBestZone(order.Delivery.Location, tracking.GetGuidOrDefault("PriceSet"))
                     order.Delivery.Location.Zone = zoneDataAccess.GetItem(bestZoneID)
                 Catch
                 End Try

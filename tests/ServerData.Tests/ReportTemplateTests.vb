@@ -87,9 +87,13 @@ Public Class ReportTemplateTests
 
         Assert.Equal(id, LocalReportStorage.GetOrAddReportTemplateID(GetType(rptInvoice), "Billing: Invoice (Ours)"))
         Assert.Equal(ReportType.InvoiceStandard, LocalReportStorage.GetReportData(id).ReportType)
+        Assert.Equal(ReportType.PriceSetDetails, LocalReportStorage.GetReportType(GetType(rptPriceSetDetails)))
     End Sub
 
     Private Class rptInvoice
+    End Class
+
+    Private Class rptPriceSetDetails
     End Class
 
     ' Without the report permissions (create 48, edit 49, delete 50, publish 56) nothing changes,
@@ -111,6 +115,11 @@ Public Class ReportTemplateTests
         Assert.Equal({"Order: Waybill"}, LocalReportStorage.GetReports().Values)
         Assert.Equal(New Byte() {1}, LocalReportStorage.GetReportData(id).Contents)
         Assert.Empty(LocalReportStorage.GetPublishDatesUTC())
+
+        ' Allowed to add but not to edit, saving the existing template changes nothing.
+        SignIn("49")
+        LocalReportStorage.AddOrUpdateReport(id, "Renamed", ReportType.Waybill, 4, {3}, Date.UtcNow)
+        Assert.Equal(New Byte() {1}, LocalReportStorage.GetReportData(id).Contents)
     End Sub
 
 End Class

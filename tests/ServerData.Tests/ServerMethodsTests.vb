@@ -113,6 +113,26 @@ Public Class ServerMethodsTests
         End Using
     End Sub
 
+    ' Applied to pricing and narrowed to the order's price set, the zone recommendation gives a
+    ' pickup without a zone the zone that the price set selects.
+    <Fact>
+    Public Sub AZonelessPickupTakesAZoneOfTheOrdersPriceSet()
+        Dim locationID As Guid = Guid.NewGuid
+        Dim priceSetID As Guid = Guid.NewGuid
+        Dim selectedZoneID As Guid = Guid.NewGuid
+        Local("INSERT INTO Destinations (ID, CompanyName, PostalCode, Archived) VALUES (@p0, 'Dock', '12345', 0)", locationID)
+        Local("INSERT INTO PriceSetLocations (ID, Name, ZipCodes, Archived) VALUES (@p0, 'A Other', '12345', 0), (@p1, 'B Selected', '12345', 0)", Guid.NewGuid, selectedZoneID)
+        Local("INSERT INTO PriceSets (ID, Name, Archived) VALUES (@p0, 'Standard', 0)", priceSetID)
+        Local("INSERT INTO PriceSetSelectedZones (ID, PriceSetID, ZoneID, Archived) VALUES (@p0, @p1, @p2, 0)", Guid.NewGuid, priceSetID, selectedZoneID)
+        Local("INSERT INTO CompanySettings (ID, Name, Value) VALUES (@p0, 'ZoneRecommendationApplyToPricing', '1'), (@p1, 'ZoneRecommendationReference', '2')", Guid.NewGuid, Guid.NewGuid)
+        Using server As New StubServer(ServerTables("Tracking", "TrackingModifiers", "TrackingModifiersCustomInput", "UserFields") & String.Format(
+            "INSERT INTO Tracking (ID, OrderID, dFrom, PriceSet) VALUES ('{0}', 'T-1003', '{1}', '{2}');", _orderID, locationID, priceSetID))
+            Properties.WebServiceURL = server.Url
+
+            Assert.Equal(selectedZoneID, ServerMethods.GetOrders({_orderID}).Single().Pickup.Location.Zone.ID)
+        End Using
+    End Sub
+
     ' A server fault is tried three times, then reaches the caller.
     <Fact>
     Public Sub AFaultIsRetriedThenThrown()
