@@ -674,6 +674,9 @@ Partial Public Class Users
         ' day 5 00:00:00.000 to day 7 23:59:59.999 local time.
         startDate = If(useFullDays = False, startDate.ToUniversalTime, startDate.Date.ToUniversalTime)
         endDate = If(useFullDays = False, endDate.ToUniversalTime, endDate.Date.AddDays(1).AddMilliseconds(-1).ToUniversalTime)
+        ' Session times are compared in local time, so the range is also kept in local time.
+        Dim localStartDate As DateTime = startDate.ToLocalTime
+        Dim localEndDate As DateTime = endDate.ToLocalTime
 
         returnValue.DispatcherTimeRate = user.DispatcherHourlyRate
         returnValue.DispatcherOrdersRate = user.DispatcherPackageRate
@@ -755,9 +758,8 @@ Partial Public Class Users
                             logIn = logIn.ToLocalTime
                             logOut = logOut.ToLocalTime
 
-                            ' The range is held in UTC for the queries, so it is compared in local time.
-                            If startDate.ToLocalTime > logIn Then logIn = startDate.ToLocalTime
-                            If endDate.ToLocalTime < logOut Then logOut = endDate.ToLocalTime
+                            If localStartDate > logIn Then logIn = localStartDate
+                            If localEndDate < logOut Then logOut = localEndDate
                             ' Each session is rounded to two decimals on its own before it is
                             ' added. Example: a 1 h 20 min session is 1.3333 hours and counts
                             ' as 1.33, so three of them total 3.99. Both ToString("N2") and
@@ -795,19 +797,19 @@ Partial Public Class Users
                             Dim sessionEndMileage As Double = Data.GetDoubleOrDefault("EndMileage")
                             'Warn the user if the payroll gets calculated against part of a session.
                             'Also redefine start and end to ensure no more than the day requested is calculated
-                            If startDate.ToLocalTime > logIn Then
+                            If localStartDate > logIn Then
                                 invalidSession = New UserSession() With {.UserID = user.ID, .LogInTime = logIn, .LogOutTime = logOut,
                                                                          .StartMileage = sessionStartMileage, .EndMileage = sessionEndMileage}
                                 returnValue.SessionCalculationWarnings.Add(invalidSession)
                             End If
-                            If endDate.ToLocalTime < logOut Then
+                            If localEndDate < logOut Then
                                 invalidSession = New UserSession() With {.UserID = user.ID, .LogInTime = logIn, .LogOutTime = logOut,
                                                                          .StartMileage = sessionStartMileage, .EndMileage = sessionEndMileage}
                                 returnValue.SessionCalculationWarnings.Add(invalidSession)
                             End If
 
-                            If startDate.ToLocalTime > logIn Then logIn = startDate.ToLocalTime
-                            If endDate.ToLocalTime < logOut Then logOut = endDate.ToLocalTime
+                            If localStartDate > logIn Then logIn = localStartDate
+                            If localEndDate < logOut Then logOut = localEndDate
 
                             ' Driver sessions are read before the order passes below. This
                             ' line assigns DriverTimeTotal from hours only, and the order
