@@ -908,23 +908,22 @@ Public Class Branches
 
     ''' <summary>
     ''' Like the DataSet overload, a record survives when any active branch holds it, so it is
-    ''' removed only when the unified cache lacks it.
+    ''' removed only when the unified cache lacks it. Nothing is removed while no active branch is
+    ''' cached.
     ''' </summary>
     Public Shared Sub RemoveInvalidRecords(Of T As IBranchable)(recordType As Branch.RecordType, ByRef list As List(Of T))
         If list Is Nothing OrElse recordType = Branch.RecordType.None Then Exit Sub 'No filtering used.
         Dim invalidRecords As New List(Of T)
         If IsInitialized AndAlso IsGlobalBranchActive <> True Then
-            For Each activeBranch In ActiveBranches
-                If BranchRecordCache(recordType).ContainsKey(activeBranch.ID) Then
-                    Dim branchCache As HashSet(Of Guid) = GetUnifiedRecordCache(recordType)
-                    For Each rec In list
-                        If rec Is Nothing Then Continue For
-                        If Not branchCache.Contains(rec.ID) Then
-                            invalidRecords.Add(rec)
-                        End If
-                    Next
-                End If
-            Next
+            If ActiveBranches.Any(Function(x) BranchRecordCache(recordType).ContainsKey(x.ID)) Then
+                Dim unifiedCache As HashSet(Of Guid) = GetUnifiedRecordCache(recordType)
+                For Each rec In list
+                    If rec Is Nothing Then Continue For
+                    If Not unifiedCache.Contains(rec.ID) Then
+                        invalidRecords.Add(rec)
+                    End If
+                Next
+            End If
             For Each record In invalidRecords
                 list.Remove(record)
             Next
